@@ -1,0 +1,15 @@
+namespace Jalvanor.Constants
+{
+    /// <summary>
+    /// Explicit values fix each device type number, so they stay stable if members are reordered.
+    /// </summary>
+    public enum EnumDeviceTypes
+    {
+        None = 0,
+        NBM = 0x1,
+        LT = 0x2,
+        XT = 0x3,
+        XToption = 0x4,
+        NS3 = 0x5
+    }
+}
