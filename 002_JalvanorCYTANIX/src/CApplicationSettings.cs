@@ -35,6 +35,34 @@ namespace Jalvanor.CYTANIX
 		public static string SelectedCOMPort { get; set; } = "Auto Scan";
 		/// <summary>Last COM port a connection succeeded on.</summary>
 		public static string LastSuccessfulCOMPort { get; set; } = "";
+		/// <summary>Warn when a calibration is due.</summary>
+		public static bool WarnCalibration { get; set; } = true;
+		/// <summary>Days before the calibration due date from which the warning shows.</summary>
+		public static int WarnDaysBeforeCal { get; set; } = 30;
+		/// <summary>Auto-zero interval of the live measurement in seconds (0: off).</summary>
+		public static int LiveMeasAutoZeroInterval { get; set; } = 0;
+		/// <summary>Folder of the device setup files.</summary>
+		public static string DirectoryDeviceSetups { get; set; } = Environment.GetFolderPath(Environment.SpecialFolder.Personal);
+		/// <summary>Show the GPS columns of the sub-datasets.</summary>
+		public static bool GPSDataSubDatasetsVisible { get; set; } = true;
+		/// <summary>Fill in the site of a dataset from the nearest known site.</summary>
+		public static bool GPSSiteDataAutoFill { get; set; } = false;
+		/// <summary>Radius within which a known site is taken, in metres.</summary>
+		public static double GPSSiteAutoFillRadius { get; set; } = 100;
+		/// <summary>Report the values table.</summary>
+		public static bool PrintReportTableValues { get; set; } = true;
+		/// <summary>Position of the values section in the report.</summary>
+		public static int PrintReportTableValuesOrder { get; set; } = 2;
+		/// <summary>Report the device information.</summary>
+		public static bool PrintReportDeviceInfo { get; set; } = true;
+		/// <summary>Report the calibration due dates.</summary>
+		public static bool PrintReportCalDueDate { get; set; } = true;
+		/// <summary>Report the location.</summary>
+		public static bool PrintReportLocation { get; set; } = true;
+		/// <summary>Report the comment.</summary>
+		public static bool PrintReportComment { get; set; } = true;
+		/// <summary>Position of the information section in the report.</summary>
+		public static int PrintReportInfoOrder { get; set; } = 1;
 
 		#endregion
 
