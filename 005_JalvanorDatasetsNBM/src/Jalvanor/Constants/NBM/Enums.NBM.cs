@@ -173,6 +173,38 @@ namespace Jalvanor.Constants.NBM
         /// Last member, usable as a marker for no valid value; members added after it take higher
         /// numbers.
         /// </summary>
-        NO_ENUM_VALUE
+        NO_ENUM_VALUE,
+        // dataset types and comment flags of the device's DL_INFO? replies, and other device tokens
+        PDV, DUAL_OVERFIELD, RFMapping_Default, MM, MinMax, DETECTORMINMAX, LiveMode, LF_SWEPT_MOD,
+        LF_SWEPT_EXT, HFSCANNER_RM2, HFSCANNER_RM2Map, LiveModeSession, LiveModeSessionRM2,
+        COMMENT, NO_COMMENT, USB, UNDEFINED, BB50, LC, LD,
+        OVL_Not_Loaded, OVL_Over_Loaded, OVL_E_Over_Loaded, OVL_H_Over_Loaded,
+        ALARM_NORMAL, ALARM_SHAPED, SPHERICAL, PEAK,
+        NBM_C2_ELECTRIC_WITH_PED, NBM_C2_ELECTRIC_WITHOUT_PED, NBM_C2_MAGNETIC, NBM_FREQ_CORR_ON,
+        NBM_GPS_NULL_DATA, NBM_LIVE_MEAS_AVG, NBM_LIVE_MEAS_MAX, NBM_LIVE_MEAS_MAXAVG,
+        NBM_LIVE_MEAS_RMS, NBM_POYNTING_VECTOR, NBM_TIMER_AUTO_STOP, NBM_ZERO_FINISHED, NBM_ZERO_NO,
+        // setup slot assignment
+        csSetupFree, csNoSetup,
+        // display choices, table flags and dictionary keys of the application
+        NONE, Dummy, Overdriven, Vm_Am, FixedNotation, EngineeringNotation, Maximum, Minimum,
+        IntervalAVG, MaxAvgMin, OvlE, MaxE, AvgE, MinE, OvlH, MaxH, AvgH, MinH,
+        PostAverage, PostAvgRMS, PostAvgMean, ActualMedian, EHP_SPECTRUM, EHP_STANDARD, EHP_XYZ,
+        EHP_MONITOR, EHP_TIME, EHP_WPM, EHP_WPM_HIST,
+        AvgMax, Logging_RMS_Values, Minute, Mean, CTemperaturePrintDisplay_ExpValSigma,
+        GPSDataVisible, GPSDataInvisible, LFT_Act, LFT_PostAvg_RMS, LFT_PostAvg_Mean,
+        Result_Act, Result_IntMax, Result_Min_Max_Avg, Result_Type, Spectrum, NativeBase,
+        LFESpectrum, LFHSpectrum, LFELowSpectrum, LFHLowSpectrum, LFELowSpectrumMeaning,
+        LFHLowSpectrumMeaning, MattBufferIndex0, MattBufferIndex1, MattBufferIndex2,
+        eHST4_STND, eHST4_SCAN, not_available, CO_First_Value_In_View, CO_Last_Value_In_View,
+        Store_on_condition, Zeroing_makes_no_sense, CConstStoreMode_Range,
+        // display units of the EHP headers and units of the table limits
+        Volt, Volt_per_m, AV_per_m, Ampere, dBuV, dBuV_per_m, dBA_per_m, LFMode,
+        ResultUnit_mW_per_m2, ResultUnit_W_per_m2, ResultUnit_A_per_m, ResultUnit_uT,
+        ResultUnit_mA_per_m, ResultUnit_T, ResultUnit_G, ResultUnit_mG, ResultUnit_Log_W_per_m2,
+        ResultUnit_UnityA_per_m,
+        // unit codes of the unit conversion (CSharedObjects); their names follow the device's coding
+        Nbm_V_m, Nbm_V2_m2, Nbm_A_m, Nbm_A2_m2, Nbm_APerM2, Nbm_W_m2, Nbm_H, Nbm_EsqOrHsq,
+        Nbm_kV_m, Nbm_uT, Nbm_mT, Nbm_mG, Nbm_G, Nbm_percent, Nbm_Unitless, Nbm_speech,
+        Nbm_FixedView, Nbm_EHP_CurTperMontSqrRooted_IOT_APerM, Nbm_EHP_CurTsqvPerMsq_IOT_APerM
     }
 }
