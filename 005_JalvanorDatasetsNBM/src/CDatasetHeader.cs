@@ -863,8 +863,6 @@ namespace Jalvanor.Datasets.NBM
 		#endregion
 
 		#region Public Events
-		public delegate void TempValueChangedDelegate(EventArgs e);
-
 		public event TempValueChangedDelegate TempUnitChanged = null;
 		public event TempValueChangedDelegate TempResultsFormatChanged = null;
 		public event TempValueChangedDelegate TempXMinMaxChanged = null;

@@ -1,4 +1,3 @@
-using Jalvanor.Framework.Lib;
 using System;
 using System.IO;
 

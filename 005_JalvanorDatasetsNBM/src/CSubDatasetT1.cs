@@ -1,5 +1,4 @@
 using Jalvanor.Constants.NBM;
-using Jalvanor.Framework.Lib;
 using System;
 using System.IO;
 

@@ -1,6 +1,4 @@
 using Jalvanor.Constants;
-using Jalvanor.Framework.Lib;
-using Jalvanor.Framework.Types;
 using System;
 
 namespace Jalvanor.Datasets.NBM
