@@ -5,7 +5,6 @@ using System.Windows.Forms;
 
 using Jalvanor.Constants;
 using Jalvanor.Constants.NBM;
-using Jalvanor.Measurement;
 using Jalvanor.Setup;
 using Jalvanor.Datasets.NBM;
 
@@ -47,16 +46,16 @@ namespace Jalvanor.CYTANIX
 
             if (CApplicationSettings.GPSDataSubDatasetsVisible)
             {
-                if ((Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_HST || Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_TIM || Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_SPA))
+                if ((Dataset.DatasetHeader.DatasetType == teNBM.HRM || Dataset.DatasetHeader.DatasetType == teNBM.TIM || Dataset.DatasetHeader.DatasetType == teNBM.SPA))
                     if (Dataset.DatasetHeader.HasGPS)
                         return true;
             }
 
 			//immer lang
 
-			if(Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_LF3
-				|| Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_LFM
-                || Dataset.DatasetHeader.DatasetType == teNBM.CDatasetType_HST) 
+			if(Dataset.DatasetHeader.DatasetType == teNBM.LF3
+				|| Dataset.DatasetHeader.DatasetType == teNBM.LFM
+                || Dataset.DatasetHeader.DatasetType == teNBM.HRM) 
 				return true;
 
 			return false;
@@ -108,51 +107,49 @@ namespace Jalvanor.CYTANIX
 
 
             // Dispatches on the fine type, while the landscape decision uses the coarse
-            // DatasetType. SRM, RM and HST share the HST layout.
+            // DatasetType. The RM2 history (HRM) has the HST layout.
             switch (Dataset.DatasetHeader.DatasetFineType)
             {
-                case teNBM.CDatasetType_N1: 
+                case teNBM.N1: 
                     result = PrintReportDatasetN1(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_XYZ: 
+                case teNBM.XYZ: 
                     result = PrintReportDatasetXYZ(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_MMN:
+                case teNBM.MON:
                     result = PrintReportDatasetMON(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_SRM:
-                case teNBM.CDatasetType_RM:
-                case teNBM.CDatasetType_HST: 
+                case teNBM.HRM: 
                     result = PrintReportDatasetHST(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_S1:
+                case teNBM.S1:
                     result = PrintReportDatasetS1(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_T1:
+                case teNBM.T1:
                     result = PrintReportDatasetT1(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_C1: 
+                case teNBM.C1: 
                     result = PrintReportDatasetC1(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_LF3: 
+                case teNBM.LF3: 
                     result = PrintReportDatasetLF3(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_LFM: 
+                case teNBM.LFM: 
                     result = PrintReportDatasetLFM(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_LFS:
+                case teNBM.LFS:
                     result = PrintReportDatasetLFS(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_LFST: 
+                case teNBM.LFP: 
                     result = PrintReportDatasetLFST(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_LFT: 
+                case teNBM.LFT: 
                     result = PrintReportDatasetLFT(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_WPV: 
+                case teNBM.WPV: 
                     result = PrintReportDatasetWPV(Dataset, e, ref y);
                     break;
-                case teNBM.CDatasetType_WPH: 
+                case teNBM.WPH: 
                     result = PrintReportDatasetWPH(Dataset, e, ref y);
                     break;
             }
@@ -198,10 +195,10 @@ namespace Jalvanor.CYTANIX
 			string[][] sColumnValues;
 			// The helper fills Colors with one code per row. Only Colors[i][0] is read, so each
 			// row needs at least one entry.
-			sColumnValues = CValuesHelpers.GetColumnValueStringsN1(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsN1(DatasetHeader, out Colors);
 			for (int i=0; i<sColumnValues.Length; i++)
 			{
-				if(Colors[i][0] == (int)teNBM.CValueColor_UpperLimit) 
+				if(Colors[i][0] == CValuesHelpers.SignalOD) 
 					SolidBrush = Brushes.Red; //alter Tabellabschnitt
 				else
 					SolidBrush = Brushes.Black; 
@@ -260,7 +257,7 @@ namespace Jalvanor.CYTANIX
 			y += size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsXYZ(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsXYZ(DatasetHeader, out Colors);
 			for (int i=0; i<sColumnValues.Length; i++)
 			{
 				for(int j=0; j<x.Length; j++)
@@ -272,7 +269,7 @@ namespace Jalvanor.CYTANIX
 						// Colors has no entry for the label column, so value column j uses
 						// Colors[i][j-1]. There is no length check, so the helper must supply one
 						// code per value column.
-						if(Colors[i][j-1] == (int)teNBM.CValueColor_UpperLimit) 
+						if(Colors[i][j-1] == CValuesHelpers.SignalOD) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -330,7 +327,7 @@ namespace Jalvanor.CYTANIX
 			y += size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsMON(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsMON(DatasetHeader, out Colors);
 			for (int i=0; i<sColumnValues.Length; i++)
 			{
 				for(int j=0; j<x.Length; j++)
@@ -342,7 +339,7 @@ namespace Jalvanor.CYTANIX
 							new RectangleF(x[0], y, x[1]-x[0]-mmTo1_100inch(25), 2*size.Height));
 					else
 					{
-						if(Colors[i][j-1] == (int)teNBM.CValueColor_UpperLimit) 
+						if(Colors[i][j-1] == CValuesHelpers.SignalOD) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -496,7 +493,7 @@ namespace Jalvanor.CYTANIX
 			y += size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-            sColumnValues = CValuesHelpers.GetColumnValueStringsHST(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+            sColumnValues = CValuesHelpers.GetColumnValueStringsHST(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
 			// Rows resume at the stored index, and the column headers above are repeated on every
@@ -519,7 +516,7 @@ namespace Jalvanor.CYTANIX
 					{
 						// Colors[i] covers value columns only, starting at column 3. Columns past
 						// its length, such as GPS, are always black.
-						if(((j - 3) < Colors[i].Length) && (Colors[i][j - 3] == (int)teNBM.CValueColor_UpperLimit)) 
+						if(((j - 3) < Colors[i].Length) && (Colors[i][j - 3] == CValuesHelpers.SignalOD)) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -615,7 +612,7 @@ namespace Jalvanor.CYTANIX
 			Brush SolidBrush = null;
 			byte[][] Colors = null;
 			string[][] sColumnValues;
-            sColumnValues = CValuesHelpers.GetColumnValueStringsS1(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+            sColumnValues = CValuesHelpers.GetColumnValueStringsS1(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             // The row height comes from the first caption and is reused for every line.
             SizeF size = e.Graphics.MeasureString(sColumnHeaders[0], HeaderFont);
@@ -841,7 +838,7 @@ namespace Jalvanor.CYTANIX
             y += size.Height;
             e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length - 1], y);
 
-            sColumnValues = CValuesHelpers.GetColumnValueStringsT1(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+            sColumnValues = CValuesHelpers.GetColumnValueStringsT1(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
             for (i = m_nPrintReportTableRowIndex; i < sColumnValues.Length; i++)
@@ -861,7 +858,7 @@ namespace Jalvanor.CYTANIX
                     {
                         // Colour codes start at column 3, and columns beyond Colors[i] print
                         // black.
-                        if (((j - 3) < Colors[i].Length) && (Colors[i][j - 3] == (int)teNBM.CValueColor_UpperLimit))
+                        if (((j - 3) < Colors[i].Length) && (Colors[i][j - 3] == CValuesHelpers.SignalOD))
                             SolidBrush = Brushes.Red; //alter Tabellabschnitt
                         else
                             SolidBrush = Brushes.Black;
@@ -1010,7 +1007,7 @@ namespace Jalvanor.CYTANIX
             y += size.Height;
             e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length - 1], y);
 
-            sColumnValues = CValuesHelpers.GetColumnValueStringsC1(DatasetHeader, Dataset.SubDatasets, bStoreRange, ref Colors, bWithGPS);
+            sColumnValues = CValuesHelpers.GetColumnValueStringsC1(DatasetHeader, Dataset.SubDatasets, bStoreRange, out Colors, bWithGPS);
 
             bool bResult = true;
             for (i = m_nPrintReportTableRowIndex; i < sColumnValues.Length; i++)
@@ -1030,7 +1027,7 @@ namespace Jalvanor.CYTANIX
                     {
                         // Colours start at column 2, so with a source column its code slot at
                         // index 1 is never read.
-                        if ((j - 2) < Colors[i].Length && (Colors[i][j - 2] == (int)teNBM.CValueColor_UpperLimit))
+                        if ((j - 2) < Colors[i].Length && (Colors[i][j - 2] == CValuesHelpers.SignalOD))
                             SolidBrush = Brushes.Red; //alter Tabellabschnitt
                         else
                             SolidBrush = Brushes.Black;
@@ -1105,7 +1102,7 @@ namespace Jalvanor.CYTANIX
 			Brush SolidBrush = null;
 			byte[][] Colors = null;
 			string[][] sColumnValues;
-			sColumnValues = CValuesHelpers.GetColumnValueStringsLF3(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsLF3(DatasetHeader, out Colors);
 			for (i=0; i<sColumnValues.Length; i++)
 			{
 				for(int j=0; j<x.Length; j++)
@@ -1115,7 +1112,7 @@ namespace Jalvanor.CYTANIX
 					else
 					{
 						// The length check leaves value columns beyond Colors[i] black.
-						if((j-1) < Colors[i].Length && Colors[i][j-1] == (int)teNBM.CValueColor_UpperLimit) 
+						if((j-1) < Colors[i].Length && Colors[i][j-1] == CValuesHelpers.SignalOD) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -1178,7 +1175,7 @@ namespace Jalvanor.CYTANIX
 			Brush SolidBrush = null;
 			byte[][] Colors = null;
 			string[][] sColumnValues;
-			sColumnValues = CValuesHelpers.GetColumnValueStringsLFM(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsLFM(DatasetHeader, out Colors);
 			for (i=0; i<sColumnValues.Length; i++)
 			{
 				for(int j=0; j<x.Length; j++)
@@ -1187,7 +1184,7 @@ namespace Jalvanor.CYTANIX
 						e.Graphics.DrawString(sColumnValues[i][j], HeaderFont, Brushes.Black, x[j], y);
 					else
 					{
-						if(((j-1) < Colors[i].Length) && (Colors[i][j-1] == (int)teNBM.CValueColor_UpperLimit)) 
+						if(((j-1) < Colors[i].Length) && (Colors[i][j-1] == CValuesHelpers.SignalOD)) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -1306,7 +1303,7 @@ namespace Jalvanor.CYTANIX
 			y = y + size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsLFS(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsLFS(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
 			for(i=m_nPrintReportTableRowIndex; i<sColumnValues.Length; i++)
@@ -1321,7 +1318,7 @@ namespace Jalvanor.CYTANIX
 					{
 						// With three columns j never reaches 3, so no value is ever drawn red in
 						// this layout.
-						if((j-3) < Colors[i].Length && (Colors[i][j-3] == (int)teNBM.CValueColor_UpperLimit)) 
+						if((j-3) < Colors[i].Length && (Colors[i][j-3] == CValuesHelpers.SignalOD)) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -1454,7 +1451,7 @@ namespace Jalvanor.CYTANIX
 			y = y + size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsLFST(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsLFST(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
 			for(i=m_nPrintReportTableRowIndex; i<sColumnValues.Length; i++)
@@ -1600,7 +1597,7 @@ namespace Jalvanor.CYTANIX
 			y = y + size.Height;
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1], y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsLFT(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsLFT(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
 			for(i=m_nPrintReportTableRowIndex; i<sColumnValues.Length; i++)
@@ -1615,7 +1612,7 @@ namespace Jalvanor.CYTANIX
 					}
 					else
 					{
-						if((j-3) < Colors[i].Length && (Colors[i][j-3] == (int)teNBM.CValueColor_UpperLimit)) 
+						if((j-3) < Colors[i].Length && (Colors[i][j-3] == CValuesHelpers.SignalOD)) 
 							SolidBrush = Brushes.Red; //alter Tabellabschnitt
 						else
 							SolidBrush = Brushes.Black; 
@@ -1729,7 +1726,7 @@ namespace Jalvanor.CYTANIX
 			// The rule runs 50 hundredths of an inch (about 12.7 mm) past the last right edge.
 			e.Graphics.DrawLine(Pens.Black, x[0], y, x[x.Length-1] + 50, y);
 
-			sColumnValues = CValuesHelpers.GetColumnValueStringsWPH(DatasetHeader, Dataset.SubDatasets, ref Colors, bWithGPS);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsWPH(DatasetHeader, Dataset.SubDatasets, out Colors, bWithGPS);
 
             bool bResult = true;
 			for(i=m_nPrintReportTableRowIndex; i<sColumnValues.Length; i++)
@@ -1814,7 +1811,7 @@ namespace Jalvanor.CYTANIX
 			Brush SolidBrush = null;
 			byte[][] Colors = null;
 			string[][] sColumnValues;
-			sColumnValues = CValuesHelpers.GetColumnValueStringsWPV(DatasetHeader, ref Colors);
+			sColumnValues = CValuesHelpers.GetColumnValueStringsWPV(DatasetHeader, out Colors);
 			for (int k=0; k<sColumnValues.Length; k++)
 			{
 				for(int l=0; l<x.Length; l++)

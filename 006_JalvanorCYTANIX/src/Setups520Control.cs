@@ -104,7 +104,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         private void InitAlarmThrsStringsN()
         {
-            string sUnitString = CSharedObjects.GetUnitString(teNBM.V_mu2);
+            string sUnitString = CSharedObjects.GetUnitString(teNBM.V_m);
             m_astrV_mAlarmThrs = new string[] { "100 m", "110 m", "125 m", "140 m", "160 m", "180 m", "200 m", "225 m", "250 m", "280 m",
                                                           "320 m", "360 m", "400 m", "450 m", "500 m", "560 m", "630 m", "710 m", "800 m", "900 m",
                                                           "1.00 ", "1.10 ", "1.25 ", "1.40 ", "1.60 ", "1.80 ", "2.00 ", "2.25 ", "2.50 ", "2.80 ",
@@ -124,7 +124,7 @@ namespace Jalvanor.CYTANIX
                 m_astrV_mAlarmThrs[i] += sUnitString;
             }
 
-            sUnitString = CSharedObjects.GetUnitString(teNBM.A_mu2);
+            sUnitString = CSharedObjects.GetUnitString(teNBM.A_m);
             m_astrA_mAlarmThrs = new string[] { "250 µ", "280 µ", "320 µ", "360 µ", "400 µ", "450 µ", "500 µ", "560 µ", "630 µ", "710 µ",
                                                           "800 µ", "900 µ", "1.00 m", "1.10 m", "1.25 m", "1.40 m", "1.60 m", "1.80 m", "2.00 m", "2.25 m", 
                                                           "2.50 m", "2.80 m", "3.20 m", "3.60 m", "4.00 m", "4.50 m", "5.00 m", "5.60 m", "6.30 m", "7.10 m", 
@@ -164,7 +164,7 @@ namespace Jalvanor.CYTANIX
                 m_astrW_m2AlarmThrs[i] += sUnitString;
             }
             
-            sUnitString = CSharedObjects.GetUnitString(teNBM.mW_m2);
+            sUnitString = CSharedObjects.GetUnitString(teNBM.mW_cm2);
             // The table entries carry their own prefix, so the first 'm' of the unit text is
             // dropped before appending. If the text had no 'm', IndexOf would return -1 and Remove
             // would throw ArgumentOutOfRangeException.
@@ -241,9 +241,9 @@ namespace Jalvanor.CYTANIX
             CValueDisplayPair[] astrAvgTimes = CAverageTimes.GetValueDisplayPairs();
             this.comboboxAvgTime.DataSource = astrAvgTimes;
 
-            this.comboboxUnit.DataSource = new CValueDisplayPair[] { new CValueDisplayPair(teNBM.V_mu2, CSharedObjects.GetUnitString(teNBM.V_mu2)),
-                                                                     new CValueDisplayPair(teNBM.A_mu2, CSharedObjects.GetUnitString(teNBM.A_mu2)),
-                                                                     new CValueDisplayPair(teNBM.mW_m2, CSharedObjects.GetUnitString(teNBM.mW_m2)),
+            this.comboboxUnit.DataSource = new CValueDisplayPair[] { new CValueDisplayPair(teNBM.V_m, CSharedObjects.GetUnitString(teNBM.V_m)),
+                                                                     new CValueDisplayPair(teNBM.A_m, CSharedObjects.GetUnitString(teNBM.A_m)),
+                                                                     new CValueDisplayPair(teNBM.mW_cm2, CSharedObjects.GetUnitString(teNBM.mW_cm2)),
                                                                      new CValueDisplayPair(teNBM.W_m2, CSharedObjects.GetUnitString(teNBM.W_m2))};
 
             this.comboboxAlarmFunction.DataSource = new CValueDisplayPair[] { new CValueDisplayPair(teNBM.ALARM_NORMAL, CDictionary.GetDictionaryEntry(teNBM.ALARM_NORMAL.ToString())), 
@@ -285,11 +285,11 @@ namespace Jalvanor.CYTANIX
         {
             string[] astrAlarmThrs_N;
 
-            if (Unit == teNBM.V_mu2)
+            if (Unit == teNBM.V_m)
             {
                 astrAlarmThrs_N = m_astrV_mAlarmThrs;
             }
-            else if (Unit == teNBM.A_mu2)
+            else if (Unit == teNBM.A_m)
             {
                 astrAlarmThrs_N = m_astrA_mAlarmThrs;
             }

@@ -173,10 +173,10 @@ namespace Jalvanor.CYTANIX
             }
 
             //multilingual
-            this.mastrAlarmMode = new string[]{CDictionary.GetDictionaryEntry(teNBM.BM_NONE.ToString()),
-                                               CDictionary.GetDictionaryEntry(teNBM.BM_AUDIO_ONLY.ToString()),
-                                               CDictionary.GetDictionaryEntry(teNBM.BM_VIBRATION_ONLY.ToString()),
-                                               CDictionary.GetDictionaryEntry(teNBM.BM_AUDIO_AND_VIBRATION.ToString())};
+            this.mastrAlarmMode = new string[]{CDictionary.GetDictionaryEntry(teNBM.AlarmMode_NONE.ToString()),
+                                               CDictionary.GetDictionaryEntry(teNBM.AlarmMode_AUDIO.ToString()),
+                                               CDictionary.GetDictionaryEntry(teNBM.AlarmMode_VIBE.ToString()),
+                                               CDictionary.GetDictionaryEntry(teNBM.AlarmMode_BOTH.ToString())};
             // These keywords are the device's alarm mode tokens, kept at the same indices as
             // mintAlarmMode and mastrAlarmMode.
             this.cmdAlarmMode = new string[]{"NONE",

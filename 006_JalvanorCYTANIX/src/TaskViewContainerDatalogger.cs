@@ -5,11 +5,8 @@ using System;
 using System.Data;
 using System.Windows.Forms;
 using Jalvanor.Constants;
-using JalvanorWordLB;
-using JalvanorExcelLB;
 using Jalvanor.Site;
 using Jalvanor.DeviceCommunication;
-using Jalvanor.XMLHandling;
 
 namespace Jalvanor.CYTANIX
 {

@@ -6,7 +6,6 @@ using System.IO;
 using Jalvanor.Setup.NBM;
 using Jalvanor.DeviceCommunication.NBM;
 using Jalvanor.Constants;
-using JalvanorGUIShared;
 
 namespace Jalvanor.CYTANIX
 {
@@ -46,15 +45,15 @@ namespace Jalvanor.CYTANIX
     {
       InitializeComponent();
 
-      m_550Control.Owner = (TaskViewConfigBase)this;
+      m_550Control.Owner = this;
       m_550Control.Dock = DockStyle.Fill;
       m_550Control.Visible = false;
 
-      m_520Control.Owner = (TaskViewConfigBase)this;
+      m_520Control.Owner = this;
       m_520Control.Dock = DockStyle.Fill;
       m_550Control.Visible = false;
 
-      m_RM2Control.Owner = (TaskViewConfigBase)this;
+      m_RM2Control.Owner = this;
       m_RM2Control.Dock = DockStyle.Fill;
       m_RM2Control.Visible = false;
 

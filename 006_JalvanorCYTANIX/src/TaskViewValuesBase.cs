@@ -421,11 +421,8 @@ namespace Jalvanor.CYTANIX
 				case teNBM.XYZ:
 					DisplayDatasetXYZ();
 					break;
-				// All three HST kinds use the same layout and are read through the HST_RM2 header
-				// type.
-				case teNBM.HST_RM2:
-				case teNBM.HST_SRM3006:
-				case teNBM.HST_SRM7006:
+				// The RM2 history is read through the HST_RM2 header type.
+				case teNBM.HRM:
 					DisplayDatasetHST();
 					break;
 				case teNBM.N1:
@@ -452,7 +449,7 @@ namespace Jalvanor.CYTANIX
 				case teNBM.LFS:
 					DisplayDatasetLFS();
 					break;
-				case teNBM.LFST:
+				case teNBM.LFP:
 					DisplayDatasetLFST();
 					break;
 				case teNBM.LFT:
@@ -879,7 +876,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderCON dshCON = (CDatasetHeaderCON)m_DatasetToDisplay.DatasetHeader;
 			// Log datasets have one more column, and an extra caption above it.
-			fLogValues = dshCON.StoreRange == teNBM.Log ? true : false;
+			fLogValues = dshCON.StoreRange == teNBM.CConstStoreMode_Range ? true : false;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionC1(dshCON);
 			ShowLabelCaptionDVG1();
 			labelCaptionDGV1a.Text = CValuesHelpers.GetTableCaptionC1a();
@@ -1424,7 +1421,7 @@ namespace Jalvanor.CYTANIX
 				// Only datasets with subdatasets, or HST datasets, list dates and times, so a
 				// format change matters only to them.
 				if (m_DatasetToDisplay.SubDatasets.Count > 0 ||
-				    m_DatasetToDisplay.DatasetHeader.DatasetType == teNBM.HST)
+				    m_DatasetToDisplay.DatasetHeader.DatasetType == teNBM.HRM)
 					m_fSomethingHasChanged = true;
 			}
 		}

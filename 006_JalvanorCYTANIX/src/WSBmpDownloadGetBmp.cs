@@ -1,9 +1,6 @@
 using System;
 
-using JalvanorGUIShared;
-using JalvanorGUIShared.Color.ColorPicker;
 using Jalvanor.DeviceCommunication;
-using JalvanorDeviceEntities;
 
 using DevComponents.DotNetBar;
 

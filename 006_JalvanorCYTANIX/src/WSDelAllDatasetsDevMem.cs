@@ -16,6 +16,10 @@ namespace Jalvanor.CYTANIX
     public const int RadioButtonDelAllDevMemChecked = 0x02;
     /// <summary>radio button del all canceled is checked</summary>
     public const int RadioButtonDelAllCancelChecked = 0x04;
+    /// <summary>start parameter: warn (delete option enabled) or not</summary>
+    public enum eWizAct { NoWarning = RadioButtonDelAllDevMemDisabled, Warning = RadioButtonDelAllDevMemEnabled }
+    /// <summary>return value: delete chosen or cancelled</summary>
+    public enum eWizRes { OKPressed = RadioButtonDelAllDevMemChecked, Cancelled = RadioButtonDelAllCancelChecked }
 
     private System.ComponentModel.IContainer components;
     private System.Windows.Forms.RadioButton RadioButtonWSDelAllDevMem;
