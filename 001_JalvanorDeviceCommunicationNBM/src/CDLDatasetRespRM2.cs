@@ -4,7 +4,6 @@ using Jalvanor.Constants.NBM;
 using Jalvanor.Datasets.NBM;
 using System.Globalization;
 using System.Diagnostics;
-using Jalvanor.Core.Extensions;
 
 namespace Jalvanor.DeviceCommunication.NBM
 {
@@ -153,12 +152,15 @@ namespace Jalvanor.DeviceCommunication.NBM
                     // Only the history type is supported; any other type ends in a parse error.
                     if (sValues[m_IdxDatasetType].Trim().Contains("HST")) // ={HST_RM2}
                     {
-                        sValues[m_IdxDatasetType] = teNBM.HST_RMII.ToString();
+                        sValues[m_IdxDatasetType] = teNBM.HRM.ToString();
                         eDatasetType = (teNBM)Enum.Parse(typeof(teNBM), sValues[m_IdxDatasetType]);
                     }
-                    if (eDatasetType == teNBM.HST_RMII)
+                    if (eDatasetType == teNBM.HRM)
                     {
                         m_Dataset = ParseHST(sValues);
+                        // A record-count mismatch gave no dataset and was already reported.
+                        if (m_Dataset == null)
+                            return;
                     }
                     else
                     {

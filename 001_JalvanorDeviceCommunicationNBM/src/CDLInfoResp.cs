@@ -60,7 +60,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                     m_eDatasetType = teNBM.LF_SWEPT_MOD;
                 else if (sType.Contains("HST"))// = {HST_RM2}
                 {
-                    sType = teNBM.HST_RMII.ToString();
+                    sType = teNBM.HRM.ToString();
                     m_eDatasetType = (teNBM)Enum.Parse(typeof(teNBM), sType);
                 }
                 else
@@ -74,7 +74,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                 // types is rejected here.
                 if (m_eDatasetType != teNBM.PDV &&
                     m_eDatasetType != teNBM.DUAL_OVERFIELD &&
-                    m_eDatasetType != teNBM.HST_RMII &&
+                    m_eDatasetType != teNBM.HRM &&
                     m_eDatasetType != teNBM.RFMapping_Default &&
                     m_eDatasetType != teNBM.MM &&
                     m_eDatasetType != teNBM.MinMax &&

@@ -46,7 +46,8 @@ namespace Jalvanor.DeviceCommunication.NBM
 
         public Boolean IsDatasetCorrupt
         {
-            get { return ((m_strResp.Trim()).EndsWith("408")); }
+            // Only a reply that is the code 408 alone marks corruption; a LastSegment of 1408 does not.
+            get { return ((m_strResp.Trim()) == "408"); }
         }
 
         #region properties

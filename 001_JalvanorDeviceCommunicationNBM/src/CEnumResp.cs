@@ -28,13 +28,13 @@ namespace Jalvanor.DeviceCommunication.NBM
 						{
 							// Sonderlocke, Get:Unit? liefert andere Werte zurück als Send:Unit
 							if(str=="V/m")
-								m_eVal = teNBM.VpM;
+								m_eVal = teNBM.V_m;
 							else if(str=="A/m")
-								m_eVal = teNBM.ApM;
+								m_eVal = teNBM.A_m;
 							else if(str=="mW/cm^2")
-								m_eVal = teNBM.mWpcm2;
+								m_eVal = teNBM.mW_cm2;
 							else if(str=="W/m^2")
-								m_eVal = teNBM.WpM2;
+								m_eVal = teNBM.W_m2;
 						}
 						else
 						{

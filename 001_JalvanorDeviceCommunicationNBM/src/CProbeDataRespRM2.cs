@@ -38,8 +38,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 				// alle Strings werden modifiziert, d.h. alle ','-Zeichen in Strings redizeirt
 				// unmodifiziert würden einige Werte inkorrekt geparst
 				string s1	= CResponseHelper.ModifyStringsInResponse( m_strResp );
-                // Parse_RM2 reports its own errors and sets m_fParsed itself, so the flag set
-                // below only repeats it.
+                // Parse_RM2 reports its own errors and sets m_fParsed itself, only on success.
                 Parse_RM2(s1); 
 			}
 			catch
@@ -48,7 +47,6 @@ namespace Jalvanor.DeviceCommunication.NBM
 				this.ParseErrorHandler();
 				return;
 			}
-            m_fParsed = true;
 		}
 
         /// <summary>

@@ -57,9 +57,9 @@ namespace Jalvanor.DeviceCommunication.NBM
 				}
 			}
 			m_BitmapStream = new MemoryStream(11000);
-			// The stream position is left at the end after the write, so readers must rewind it
-			// first.
 			m_BitmapStream.Write((byte[])arImage.ToArray(typeof(byte)), 0, arImage.Count);
+			// Rewound so that readers get the bitmap from its start.
+			m_BitmapStream.Position = 0;
 			m_fParsed = true;
 		}
 

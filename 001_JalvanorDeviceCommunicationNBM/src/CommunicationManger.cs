@@ -37,3 +37,15 @@ namespace Jalvanor.DeviceCommunication.NBM
     public delegate void DisconnectedDelegate(CCommunicationManager sender, DisconnectedEventArgs e);
     public delegate void FirmwareUpdaterDetectedDelegate(CCommunicationManager sender, FirmwareUpdaterDetectedEventArgs e);
 }
+
+namespace Jalvanor.DeviceCommunication.NBM
+{
+    /// <summary>
+    /// Event data of the manager's events; no handler reads more than EventArgs carries.
+    /// </summary>
+    public class ConnectedEventArgs : EventArgs { }
+    public class DisconnectedEventArgs : EventArgs { }
+    public class CommandSentEventArgs : EventArgs { }
+    public class BlockSentEventArgs : EventArgs { }
+    public class FirmwareUpdaterDetectedEventArgs : EventArgs { }
+}

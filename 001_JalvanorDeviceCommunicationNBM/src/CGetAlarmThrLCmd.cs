@@ -1,0 +1,23 @@
+namespace Jalvanor.DeviceCommunication.NBM
+{
+    /// <summary>
+    /// Queries the low alarm threshold (index 1..62).
+    /// </summary>
+    public class CGetAlarmThrLCmd : CCommand
+    {
+        public override string TxString
+        {
+            get { return "ALARM_THR_L?"; }
+        }
+
+        public override teCmdRespGroup CmdRespGroup
+        {
+            get { return teCmdRespGroup.NORMAL_RESP; }
+        }
+
+        public override CResponse GetNewResponse()
+        {
+            return new CIntegerResp(ResponseHandler, this);
+        }
+    }
+}
