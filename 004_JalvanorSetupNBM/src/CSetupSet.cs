@@ -30,7 +30,7 @@ namespace Jalvanor.Setup.NBM
             }
             // For example, "C:\out\a.xml" with PN "X1" gives "C:\out\X1a.xml". A name that already
             // starts with PN is kept unchanged.
-            return strDir + @"\" + strName;
+            return System.IO.Path.Combine( strDir, strName );
          }
          catch
          {

@@ -152,6 +152,15 @@ namespace Jalvanor.CYTANIX.Tests
         }
 
         [Theory]
+        [InlineData("a.nbc", "520_a.nbc")]
+        [InlineData("520_a.nbc", "520_a.nbc")]
+        public void TheProductPrefixIsPutBeforeTheFileNameOnce(string name, string expected)
+        {
+            string dir = Path.GetTempPath();
+            Assert.Equal(Path.Combine(dir, expected), CSetupSet.InsertProductNameInPath(Path.Combine(dir, name), "520_"));
+        }
+
+        [Theory]
         [InlineData("520_FactorySetup.nbc", "NBM-520")]
         [InlineData("510_FactorySetup.nbc", "NIM-510")]
         [InlineData("RM2_FactorySetup.nbc", "RADMAN2")]
