@@ -6,8 +6,8 @@ namespace Jalvanor.CYTANIX
 {
     /// <summary>
     /// Static holder for the UI and message texts: a built-in English table plus a user-supplied
-    /// table that takes precedence at lookup. Both fields are public and start out null, so
-    /// GetDictionaryEntry and ContainsKey throw until both have been assigned.
+    /// table that takes precedence at lookup. The override table starts empty; GetDictionaryEntry
+    /// and ContainsKey need CreateDefaultDictionary to have run.
     /// </summary>
     public static class CDictionary
     {
@@ -17,10 +17,9 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         public static Dictionary<string, string> DefaultDictionary;
         /// <summary>
-        /// Overrides looked up before the defaults. It is never created here, so it must be
-        /// assigned elsewhere (an empty dictionary is enough) before any lookup runs.
+        /// Overrides looked up before the defaults. It starts empty.
         /// </summary>
-        public static Dictionary<string, string> VariableDictionary;
+        public static Dictionary<string, string> VariableDictionary = new Dictionary<string, string>();
 
 
         /// <summary>
@@ -37,41 +36,41 @@ namespace Jalvanor.CYTANIX
             // changes the key. Any user table that translates the old name then stops matching and
             // the default text is shown instead.
             DefaultDictionary.Add(teNBM.OK.ToString(), "OK");
-            DefaultDictionary.Add(teNBM.Normal.ToString(), "Normal");
+            DefaultDictionary.Add(teNBM.NOR.ToString(), "Normal");
             DefaultDictionary.Add(teNBM.XYZ.ToString(), "XYZ");
-            DefaultDictionary.Add(teNBM.History.ToString(), "History");
-            DefaultDictionary.Add(teNBM.Monitor.ToString(), "Monitor");
-            DefaultDictionary.Add(teNBM.SpatialAVG.ToString(), "Spatial Avg");
-            DefaultDictionary.Add(teNBM.Conditional.ToString(), "Conditional");
-            DefaultDictionary.Add(teNBM.Timer.ToString(), "Timer");
+            DefaultDictionary.Add(teNBM.HRM.ToString(), "History");
+            DefaultDictionary.Add(teNBM.MON.ToString(), "Monitor");
+            DefaultDictionary.Add(teNBM.SPA.ToString(), "Spatial Avg");
+            DefaultDictionary.Add(teNBM.CON.ToString(), "Conditional");
+            DefaultDictionary.Add(teNBM.TIM.ToString(), "Timer");
             // Literal key, not taken from teNBM; it must not equal the name of any enum member
             // added in this method or Add throws.
             DefaultDictionary.Add("CORRUPT", "corrupt");
-            DefaultDictionary.Add(teNBM.On.ToString(), "On");
-            DefaultDictionary.Add(teNBM.Off.ToString(), "Off");
+            DefaultDictionary.Add(teNBM.ON.ToString(), "On");
+            DefaultDictionary.Add(teNBM.OFF.ToString(), "Off");
             DefaultDictionary.Add(teNBM.FixedNotation.ToString(), "Fixed Notation");
             DefaultDictionary.Add(teNBM.EngineeringNotation.ToString(), "Engineering Notation");
             // The display text differs from the key, so callers must look up the enum name, not
             // the text.
             DefaultDictionary.Add(teNBM.Vm_Am.ToString(), "V/m and A/m"); 
-            DefaultDictionary.Add(teNBM.Selected.ToString(), "Selected");
-            DefaultDictionary.Add(teNBM.Actual.ToString(), "Actual");
-            DefaultDictionary.Add(teNBM.Average.ToString(), "Average");
-            DefaultDictionary.Add(teNBM.MaxHold.ToString(), "Max Hold");
-            DefaultDictionary.Add(teNBM.MaxAvg.ToString(), "Max Avg");
+            DefaultDictionary.Add(teNBM.SELECTED.ToString(), "Selected");
+            DefaultDictionary.Add(teNBM.ACT.ToString(), "Actual");
+            DefaultDictionary.Add(teNBM.AVG.ToString(), "Average");
+            DefaultDictionary.Add(teNBM.MAX_HOLD.ToString(), "Max Hold");
+            DefaultDictionary.Add(teNBM.MAX_AVG.ToString(), "Max Avg");
             DefaultDictionary.Add(teNBM.Maximum.ToString(), "Maximum");
             DefaultDictionary.Add(teNBM.Minimum.ToString(), "Minimum");
             DefaultDictionary.Add(teNBM.IntervalAVG.ToString(), "Interval AVG");
             DefaultDictionary.Add(teNBM.MaxAvgMin.ToString(), "Max, Avg, Min"); 
-            DefaultDictionary.Add(teNBM.Efield.ToString(), "E-Field");
-            DefaultDictionary.Add(teNBM.Hfield.ToString(), "H-Field");
-            DefaultDictionary.Add(teNBM.Sfield.ToString(), "S-Field");
-            DefaultDictionary.Add(teNBM.Factory.ToString(), "Factory");
-            DefaultDictionary.Add(teNBM.User.ToString(), "User");
-            DefaultDictionary.Add(teNBM.Exposure.ToString(), "Exposure");
-            DefaultDictionary.Add(teNBM.Overload.ToString(), "Overload");
-            DefaultDictionary.Add(teNBM.Max.ToString(), "Max");
-            DefaultDictionary.Add(teNBM.Min.ToString(), "Min");
+            DefaultDictionary.Add(teNBM.E.ToString(), "E-Field");
+            DefaultDictionary.Add(teNBM.H.ToString(), "H-Field");
+            DefaultDictionary.Add(teNBM.S.ToString(), "S-Field");
+            DefaultDictionary.Add(teNBM.FACTORY.ToString(), "Factory");
+            DefaultDictionary.Add(teNBM.USER.ToString(), "User");
+            DefaultDictionary.Add(teNBM.EXPOSURE.ToString(), "Exposure");
+            DefaultDictionary.Add(teNBM.OVERLOAD.ToString(), "Overload");
+            DefaultDictionary.Add(teNBM.MAX.ToString(), "Max");
+            DefaultDictionary.Add(teNBM.MIN.ToString(), "Min");
             DefaultDictionary.Add(teNBM.OvlE.ToString(), "OvlE");
             DefaultDictionary.Add(teNBM.MaxE.ToString(), "MaxE");
             DefaultDictionary.Add(teNBM.AvgE.ToString(), "AvgE");
@@ -82,10 +81,10 @@ namespace Jalvanor.CYTANIX
             DefaultDictionary.Add(teNBM.MinH.ToString(), "MinH"); 
             // The key is the enum name, so it does not clash with the literal keys "Yes" and "No"
             // added further down; only exact, case-sensitive matches collide.
-            DefaultDictionary.Add(teNBM.NONE.ToString(), "NONE");
-            DefaultDictionary.Add(teNBM.Audio.ToString(), "AUDIO");
-            DefaultDictionary.Add(teNBM.Vibe.ToString(), "VIBE");
-            DefaultDictionary.Add(teNBM.Both.ToString(), "BOTH");
+            DefaultDictionary.Add(teNBM.AlarmMode_NONE.ToString(), "NONE");
+            DefaultDictionary.Add(teNBM.AlarmMode_AUDIO.ToString(), "AUDIO");
+            DefaultDictionary.Add(teNBM.AlarmMode_VIBE.ToString(), "VIBE");
+            DefaultDictionary.Add(teNBM.AlarmMode_BOTH.ToString(), "BOTH");
 
 
             // Connection error texts. Each of the "Unable to maintain connection" messages is a
@@ -645,9 +644,9 @@ namespace Jalvanor.CYTANIX
             // $01$ is replaced with the count of datasets skipped because they already exist.
             DefaultDictionary.Add("XDatasetsAlreadyExist", "$01$ already existing datasets were not imported.");
 
-            DefaultDictionary.Add(teNBM.Continuous.ToString(), "Continuous");
-            DefaultDictionary.Add(teNBM.Discrete.ToString(), "Discrete");
-            DefaultDictionary.Add(teNBM.Permanent.ToString(), "Permanent");
+            DefaultDictionary.Add(teNBM.CONTINUOUS.ToString(), "Continuous");
+            DefaultDictionary.Add(teNBM.DISCRETE.ToString(), "Discrete");
+            DefaultDictionary.Add(teNBM.PERMANENT.ToString(), "Permanent");
             DefaultDictionary.Add(teNBM.PostAverage.ToString(), "Post-Average");
             DefaultDictionary.Add("labelPostAvgTime", "Post-Average Time");
 

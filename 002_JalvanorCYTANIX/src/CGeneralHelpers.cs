@@ -2,8 +2,6 @@ using System;
 using System.Linq;
 using Jalvanor.Constants.NBM;
 using Jalvanor.Datasets.NBM;
-using Jalvanor.Datasets.NBM.Types;
-using Jalvanor.DeviceCommunication.LKM;
 
 namespace Jalvanor.CYTANIX
 {
@@ -246,13 +244,13 @@ namespace Jalvanor.CYTANIX
 
             // don't translate
             if (Dataset.VoiceComment == null)
-                ret[5] = teNBM.no.ToString(); // PD_CommentType
+                ret[5] = teNBM.NO.ToString(); // PD_CommentType
             else
-                ret[5] = teNBM.yes.ToString();  // PD_CommentType
+                ret[5] = teNBM.YES.ToString();  // PD_CommentType
 
 
             // Slot 24 is translated display text, unlike the untranslated yes/no in slot 5.
-            if (DHeader.FreqMode == teNBM.HPK)
+            if (DHeader.FreqMode == teNBM.HIGHESTPEAK)
                 ret[24] = CDictionary.GetDictionaryEntry("ColumnDSValuesHighestPeak"); // Wideband
             else
                 ret[24] = CDictionary.GetDictionaryEntry("ColumnDSValuesWideband"); // Wideband
@@ -271,7 +269,7 @@ namespace Jalvanor.CYTANIX
                 ret[22] = DHeaderLFS.AvgSamples.ToString();
                 ret[23] = DHeaderLFS.AvgSamplesProgress.ToString();
             }
-            else if (DHeader.DatasetType == teNBM.LST)
+            else if (DHeader.DatasetType == teNBM.LFP)
             {	// LFST
                 CDatasetHeaderLFST DHeaderLFST = (CDatasetHeaderLFST)DHeader;				
                 ret[1] = "1";

@@ -368,7 +368,7 @@ namespace Jalvanor.CYTANIX
         {
             double Eref;
             double Percentvalue;
-            if (FieldType == teNBM.Nbm_EField)
+            if (FieldType == teNBM.E)
             {
                 Eref = GetErefStnd(Standard, Frequency);
                 // The reference level is squared, so the measured value must also be in the
@@ -377,7 +377,7 @@ namespace Jalvanor.CYTANIX
                 Percentvalue = (100 * Percentvalue) / Eref / Eref;
                 return Percentvalue;
             }
-            else if (FieldType == teNBM.Nbm_HField)
+            else if (FieldType == teNBM.H)
             {
                 Eref = GetHrefStnd(Standard, Frequency);
                 Percentvalue = UnitConversion(Value, SourceUnit, teNBM.Nbm_EsqOrHsq);
@@ -393,7 +393,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         public static string GetPercentOfStndString(double Value, CStandard Standard, double Frequency, teNBM SourceUnit, teNBM FieldType)
         {
-            if (FieldType == teNBM.Nbm_EField || FieldType == teNBM.Nbm_HField)
+            if (FieldType == teNBM.E || FieldType == teNBM.H)
             {
                 double PercentValue = GetPercentOfStnd(Value, Standard, Frequency, SourceUnit, FieldType);
                 return PercentValueToString(PercentValue);
@@ -408,13 +408,13 @@ namespace Jalvanor.CYTANIX
         public static double GetPercentOfStnd(double Value, double Eref_E, double Eref_H, teNBM SourceUnit, teNBM FieldType)
         {
             double Percentvalue;
-            if (FieldType == teNBM.Nbm_EField)
+            if (FieldType == teNBM.E)
             {
                 Percentvalue = UnitConversion(Value, SourceUnit, teNBM.Nbm_EsqOrHsq);
                 Percentvalue = (100 * Percentvalue) / Eref_E / Eref_E;
                 return Percentvalue;
             }
-            else if (FieldType == teNBM.Nbm_HField)
+            else if (FieldType == teNBM.H)
             {
                 Percentvalue = UnitConversion(Value, SourceUnit, teNBM.Nbm_EsqOrHsq);
                 Percentvalue = (100 * Percentvalue) / Eref_H / Eref_H;
@@ -425,7 +425,7 @@ namespace Jalvanor.CYTANIX
 
         public static string GetPercentOfStndString(double Value, double Eref_E, double Eref_H, teNBM SourceUnit, teNBM FieldType)
         {
-            if (FieldType == teNBM.Nbm_EField || FieldType == teNBM.Nbm_HField)
+            if (FieldType == teNBM.E || FieldType == teNBM.H)
             {
                 double PercentValue = GetPercentOfStnd(Value, Eref_E, Eref_H, SourceUnit, FieldType);
                 return PercentValueToString(PercentValue);
@@ -443,13 +443,13 @@ namespace Jalvanor.CYTANIX
         public static string GetFieldStrengthFromPercentString(double Value, double Eref_E, double Eref_H, teNBM FieldType, teNBM TargetUnit, teNBM ResultFormat)
         {
             double UnitConvertedValue;
-            if (FieldType == teNBM.Nbm_EField)
+            if (FieldType == teNBM.E)
             {
                 UnitConvertedValue = (Value / 100 * Eref_E * Eref_E);
                 UnitConvertedValue = UnitConversion(UnitConvertedValue, teNBM.Nbm_EsqOrHsq, TargetUnit);
                 return TriadValueToString(UnitConvertedValue, TargetUnit, ResultFormat);
             }
-            else if (FieldType == teNBM.Nbm_HField)
+            else if (FieldType == teNBM.H)
             {
                 UnitConvertedValue = (Value / 100 * Eref_H * Eref_H);
                 UnitConvertedValue = UnitConversion(UnitConvertedValue, teNBM.Nbm_EsqOrHsq, TargetUnit);
@@ -479,19 +479,19 @@ namespace Jalvanor.CYTANIX
             string sEHPSpan;
             switch (eEHPSpan)
             {
-                case teNBM.Nbm_EHP_100Hz:
-                case teNBM.Nbm_EHP_200Hz:
-                case teNBM.Nbm_EHP_500Hz:
-                case teNBM.Nbm_EHP_1kHz:
-                case teNBM.Nbm_EHP_2kHz:
+                case teNBM._100Hz:
+                case teNBM._200Hz:
+                case teNBM._500Hz:
+                case teNBM._1kHz:
+                case teNBM._2kHz:
                     {
                         tmpValue = Freq;
                         sEHPSpan = tmpValue.ToString("0.0", NumberFormatInfo);
                         break;
                     }
-                case teNBM.Nbm_EHP_10kHz:
-                case teNBM.Nbm_EHP_100kHz:
-                case teNBM.Nbm_EHP_400kHz:
+                case teNBM._10kHz:
+                case teNBM._100kHz:
+                case teNBM._400kHz:
                     {
                         tmpValue = Freq / 1000;
                         sEHPSpan = tmpValue.ToString("0.000", NumberFormatInfo);
@@ -513,19 +513,19 @@ namespace Jalvanor.CYTANIX
             string sEHPSpan;
             switch (eEHPSpan)
             {
-                case teNBM.Nbm_EHP_100Hz:
-                case teNBM.Nbm_EHP_200Hz:
-                case teNBM.Nbm_EHP_500Hz:
-                case teNBM.Nbm_EHP_1kHz:
-                case teNBM.Nbm_EHP_2kHz:
+                case teNBM._100Hz:
+                case teNBM._200Hz:
+                case teNBM._500Hz:
+                case teNBM._1kHz:
+                case teNBM._2kHz:
                     {
                         tmpValue = Freq;
                         sEHPSpan = tmpValue.ToString("0.0", NumberFormatInfo) + " Hz";
                         break;
                     }
-                case teNBM.Nbm_EHP_10kHz:
-                case teNBM.Nbm_EHP_100kHz:
-                case teNBM.Nbm_EHP_400kHz:
+                case teNBM._10kHz:
+                case teNBM._100kHz:
+                case teNBM._400kHz:
                     {
                         tmpValue = Freq / 1000;
                         sEHPSpan = tmpValue.ToString("0.000", NumberFormatInfo) + " kHz";
@@ -543,16 +543,16 @@ namespace Jalvanor.CYTANIX
             string sEHPSpan;
             switch (eEHPSpan)
             {
-                case teNBM.Nbm_EHP_100Hz:
-                case teNBM.Nbm_EHP_200Hz:
-                case teNBM.Nbm_EHP_500Hz:
-                case teNBM.Nbm_EHP_1kHz:
-                case teNBM.Nbm_EHP_2kHz:
+                case teNBM._100Hz:
+                case teNBM._200Hz:
+                case teNBM._500Hz:
+                case teNBM._1kHz:
+                case teNBM._2kHz:
                     sEHPSpan = "Hz";
                     break;
-                case teNBM.Nbm_EHP_10kHz:
-                case teNBM.Nbm_EHP_100kHz:
-                case teNBM.Nbm_EHP_400kHz:
+                case teNBM._10kHz:
+                case teNBM._100kHz:
+                case teNBM._400kHz:
                     sEHPSpan = "kHz";
                     break;
                 default:
@@ -1106,14 +1106,18 @@ namespace Jalvanor.CYTANIX
             {
                 case teNBM.Nbm_V2_m2:
                 case teNBM.Nbm_V_m:
+                case teNBM.V_m:
                     return "V/m";
                 case teNBM.Nbm_A2_m2:
                 case teNBM.Nbm_A_m:
                 case teNBM.Nbm_EHP_CurTperMontSqrRooted_IOT_APerM:
+                case teNBM.A_m:
                     return "A/m";
                 case teNBM.Nbm_W_m2: // mW/cm2
+                case teNBM.mW_cm2:
                     return "mW/cm²";
                 case teNBM.Nbm_H: // W/m2
+                case teNBM.W_m2:
                     return "W/m²";
                 case teNBM.Nbm_percent: // ExpLimit
                 case teNBM.Nbm_Unitless:
@@ -1297,14 +1301,14 @@ namespace Jalvanor.CYTANIX
 
             switch (eEHPSpan)
             {
-                case teNBM.Nbm_EHP_100Hz: sEHPSpan = "100 Hz"; break;
-                case teNBM.Nbm_EHP_200Hz: sEHPSpan = "200 Hz"; break;
-                case teNBM.Nbm_EHP_500Hz: sEHPSpan = "500 Hz"; break;
-                case teNBM.Nbm_EHP_1kHz: sEHPSpan = "1 kHz"; break;
-                case teNBM.Nbm_EHP_2kHz: sEHPSpan = "2 kHz"; break;
-                case teNBM.Nbm_EHP_10kHz: sEHPSpan = "10 kHz"; break;
-                case teNBM.Nbm_EHP_100kHz: sEHPSpan = "100 kHz"; break;
-                case teNBM.Nbm_EHP_400kHz: sEHPSpan = "400 kHz"; break;
+                case teNBM._100Hz: sEHPSpan = "100 Hz"; break;
+                case teNBM._200Hz: sEHPSpan = "200 Hz"; break;
+                case teNBM._500Hz: sEHPSpan = "500 Hz"; break;
+                case teNBM._1kHz: sEHPSpan = "1 kHz"; break;
+                case teNBM._2kHz: sEHPSpan = "2 kHz"; break;
+                case teNBM._10kHz: sEHPSpan = "10 kHz"; break;
+                case teNBM._100kHz: sEHPSpan = "100 kHz"; break;
+                case teNBM._400kHz: sEHPSpan = "400 kHz"; break;
             }
             return sEHPSpan;
         }
@@ -1314,12 +1318,12 @@ namespace Jalvanor.CYTANIX
             string sEHPFieldTyp = string.Empty;
             switch (eEHPFieldTyp)
             {
-                case teNBM.Nbm_EHP_1kVPerM: sEHPFieldTyp = "1 kV/m"; break;
-                case teNBM.Nbm_EHP_100kVPerM: sEHPFieldTyp = "100 kV/m"; break;
-                case teNBM.Nbm_EHP_100uT: sEHPFieldTyp = "100 µT"; break;
-                case teNBM.Nbm_EHP_10mT: sEHPFieldTyp = "10 mT"; break;
-                case teNBM.Nbm_EHP_1G: sEHPFieldTyp = "1 G"; sEHPFieldTyp = "100 µT"; break;
-                case teNBM.Nbm_EHP_100G: sEHPFieldTyp = "100 G"; sEHPFieldTyp = "10 mT"; break;
+                case teNBM._1kV_m: sEHPFieldTyp = "1 kV/m"; break;
+                case teNBM._100kV_m: sEHPFieldTyp = "100 kV/m"; break;
+                case teNBM._100uT: sEHPFieldTyp = "100 µT"; break;
+                case teNBM._10mT: sEHPFieldTyp = "10 mT"; break;
+                case teNBM._1G: sEHPFieldTyp = "1 G"; sEHPFieldTyp = "100 µT"; break;
+                case teNBM._100G: sEHPFieldTyp = "100 G"; sEHPFieldTyp = "10 mT"; break;
             }
             return sEHPFieldTyp;
         }
@@ -1332,12 +1336,12 @@ namespace Jalvanor.CYTANIX
             teNBM BaseUnit = teNBM.Nbm_V_m;
             switch (eEHPFieldTyp)
             {
-                case teNBM.Nbm_EHP_1kVPerM: BaseUnit = teNBM.Nbm_V_m; break;
-                case teNBM.Nbm_EHP_100kVPerM: BaseUnit = teNBM.Nbm_kV_m; break;
-                case teNBM.Nbm_EHP_100uT: BaseUnit = teNBM.Nbm_uT; break;
-                case teNBM.Nbm_EHP_10mT: BaseUnit = teNBM.Nbm_mT; break;
-                case teNBM.Nbm_EHP_1G: BaseUnit = teNBM.Nbm_mG; break;
-                case teNBM.Nbm_EHP_100G: BaseUnit = teNBM.Nbm_G; break;
+                case teNBM._1kV_m: BaseUnit = teNBM.Nbm_V_m; break;
+                case teNBM._100kV_m: BaseUnit = teNBM.Nbm_kV_m; break;
+                case teNBM._100uT: BaseUnit = teNBM.Nbm_uT; break;
+                case teNBM._10mT: BaseUnit = teNBM.Nbm_mT; break;
+                case teNBM._1G: BaseUnit = teNBM.Nbm_mG; break;
+                case teNBM._100G: BaseUnit = teNBM.Nbm_G; break;
             }
             return BaseUnit;
         }
@@ -1349,13 +1353,13 @@ namespace Jalvanor.CYTANIX
         public static teNBM GetEHPResultTyp(teNBM eEHPFieldTyp)
         {
             teNBM BaseTyp;
-            if (eEHPFieldTyp == teNBM.Nbm_EHP_1kVPerM || eEHPFieldTyp == teNBM.Nbm_EHP_100kVPerM)
+            if (eEHPFieldTyp == teNBM._1kV_m || eEHPFieldTyp == teNBM._100kV_m)
             {
-                BaseTyp = teNBM.Nbm_EField;
+                BaseTyp = teNBM.E;
             }
             else
             {
-                BaseTyp = teNBM.Nbm_HField;
+                BaseTyp = teNBM.H;
             }
             return BaseTyp;
         }
@@ -1367,7 +1371,7 @@ namespace Jalvanor.CYTANIX
         public static teNBM GetBaseUnitforEHPVal(teNBM eEHPFieldTyp)
         {
             teNBM BaseTyp;
-            if (GetEHPResultTyp(eEHPFieldTyp) == teNBM.Nbm_EField)
+            if (GetEHPResultTyp(eEHPFieldTyp) == teNBM.E)
             {
                 BaseTyp = teNBM.Nbm_V_m;
             }
@@ -1387,14 +1391,14 @@ namespace Jalvanor.CYTANIX
             double Aufloesung = 0;
             switch (eEHPSpan)
             {
-                case teNBM.Nbm_EHP_100Hz: Aufloesung = 0.24414; break;
-                case teNBM.Nbm_EHP_200Hz: Aufloesung = 0.48828; break;
-                case teNBM.Nbm_EHP_500Hz: Aufloesung = 1.22070; break;
-                case teNBM.Nbm_EHP_1kHz: Aufloesung = 2.4414; break;
-                case teNBM.Nbm_EHP_2kHz: Aufloesung = 4.8828; break;
-                case teNBM.Nbm_EHP_10kHz: Aufloesung = 24.414; break;
-                case teNBM.Nbm_EHP_100kHz: Aufloesung = 244.14; break;
-                case teNBM.Nbm_EHP_400kHz: Aufloesung = 976.56; break;
+                case teNBM._100Hz: Aufloesung = 0.24414; break;
+                case teNBM._200Hz: Aufloesung = 0.48828; break;
+                case teNBM._500Hz: Aufloesung = 1.22070; break;
+                case teNBM._1kHz: Aufloesung = 2.4414; break;
+                case teNBM._2kHz: Aufloesung = 4.8828; break;
+                case teNBM._10kHz: Aufloesung = 24.414; break;
+                case teNBM._100kHz: Aufloesung = 244.14; break;
+                case teNBM._400kHz: Aufloesung = 976.56; break;
             }
             return Aufloesung;
         }

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Jalvanor.Constants.NBM;
 using Jalvanor.Datasets.NBM;
-using Jalvanor.Helpers.NBM;
 
 
 namespace Jalvanor.CYTANIX
@@ -90,41 +89,41 @@ namespace Jalvanor.CYTANIX
                     switch (((CDatasetHeaderLFS)dsh).ResultType)
                     {
                         case teNBM.MattBufferIndex1: // maximum hold
-                            dsh.TempGraphResultsDisplay = teNBM.Max;
+                            dsh.TempGraphResultsDisplay = teNBM.MAX;
                             break;
                         case teNBM.MattBufferIndex2: // minimum hold
-                            dsh.TempGraphResultsDisplay = teNBM.Min;
+                            dsh.TempGraphResultsDisplay = teNBM.MIN;
                             break;
                         case teNBM.MattBufferIndex0: // one dataset
                             dsh.TempGraphResultsDisplay = teNBM.AvgMax;
                             break;
                         default: // average
-                            dsh.TempGraphResultsDisplay = teNBM.Avg;
+                            dsh.TempGraphResultsDisplay = teNBM.AVG;
                             break;
                     }
                     break;
-                case teNBM.LFST:
+                case teNBM.LFP:
                     switch (((CDatasetHeaderLFST)dsh).ResultType)
                     {
                         case teNBM.MattBufferIndex1: // maximum hold
-                            dsh.TempGraphResultsDisplay = teNBM.Max;
+                            dsh.TempGraphResultsDisplay = teNBM.MAX;
                             break;
                         case teNBM.MattBufferIndex2: // minimum hold
-                            dsh.TempGraphResultsDisplay = teNBM.Min;
+                            dsh.TempGraphResultsDisplay = teNBM.MIN;
                             break;
                         case teNBM.MattBufferIndex0: // one dataset
                             dsh.TempGraphResultsDisplay = teNBM.AvgMax;
                             break;
                         default: // average
-                            dsh.TempGraphResultsDisplay = teNBM.Avg;
+                            dsh.TempGraphResultsDisplay = teNBM.AVG;
                             break;
                     }
                     break;
                 case teNBM.WPH:
-                    dsh.TempGraphResultsDisplay = teNBM.Min;
+                    dsh.TempGraphResultsDisplay = teNBM.MIN;
                     break;
                 default:
-                    dsh.TempGraphResultsDisplay = teNBM.Avg;
+                    dsh.TempGraphResultsDisplay = teNBM.AVG;
                     break;
             }
             // Setting marker 1 one unit left of the X minimum places it outside the visible range.
@@ -139,7 +138,7 @@ namespace Jalvanor.CYTANIX
                 // when the interval is 1800 s or more.
                 dshTIM.TempPostAvgTime = dshTIM.TempValidPostAvgTimes[0];
             }
-            else if (dsh.DatasetType == teNBM.HST)
+            else if (dsh.DatasetType == teNBM.HRM)
             {
                 CDatasetHeaderHST_RM2 dshHST = (CDatasetHeaderHST_RM2)dsh;
                 dshHST.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes((double)dshHST.Interval);
@@ -175,7 +174,7 @@ namespace Jalvanor.CYTANIX
 
             // For spectrum types these field-type ranges override the probe range. Field types not
             // listed keep the probe values.
-            if ((dsh.DatasetType == teNBM.LFS) || (dsh.DatasetType == teNBM.LFST) || (dsh.DatasetType == teNBM.LFT))
+            if ((dsh.DatasetType == teNBM.LFS) || (dsh.DatasetType == teNBM.LFP) || (dsh.DatasetType == teNBM.LFT))
             {
                 switch (dsh.FieldTyp)
                 {
@@ -234,7 +233,7 @@ namespace Jalvanor.CYTANIX
             }
           
             // LFST always ends with this fixed range, whatever was set above.
-            if (dsh.DatasetType == teNBM.LFST)
+            if (dsh.DatasetType == teNBM.LFP)
             {
                 dsh.TempYMin = 0.001F;
                 dsh.TempYMax = 2000.0F;
@@ -253,8 +252,8 @@ namespace Jalvanor.CYTANIX
 
             // Only the listed dataset types have zoom defaults. Any other type keeps its previous
             // axis values, apart from TempZoomed being cleared.
-            if ((dsh.DatasetType != teNBM.TIM) && (dsh.DatasetType != teNBM.HST) && (dsh.DatasetType != teNBM.CON) &&
-                (dsh.DatasetType != teNBM.LFS) && (dsh.DatasetType != teNBM.LFST) && (dsh.DatasetType != teNBM.LFT) && (dsh.DatasetType != teNBM.WPH))
+            if ((dsh.DatasetType != teNBM.TIM) && (dsh.DatasetType != teNBM.HRM) && (dsh.DatasetType != teNBM.CON) &&
+                (dsh.DatasetType != teNBM.LFS) && (dsh.DatasetType != teNBM.LFP) && (dsh.DatasetType != teNBM.LFT) && (dsh.DatasetType != teNBM.WPH))
             {
                 return;
             }
@@ -279,7 +278,7 @@ namespace Jalvanor.CYTANIX
                     dsh.TempXMax = 60;
                 }
             }
-            else if (dsh.DatasetType == teNBM.HST)
+            else if (dsh.DatasetType == teNBM.HRM)
             {
                 // HST and WPH plot time backwards from 0, so only the minimum depends on the
                 // length of the data.
@@ -304,7 +303,7 @@ namespace Jalvanor.CYTANIX
                 dsh.TempXMin = 0;
                 dsh.TempXMax = CValuesChartHelpers.GetXConditional100Percent(dshCON);
             }
-            else if ((dsh.DatasetType == teNBM.LFS) || (dsh.DatasetType == teNBM.LFST))
+            else if ((dsh.DatasetType == teNBM.LFS) || (dsh.DatasetType == teNBM.LFP))
             {
                 dsh.TempXMin = 0;
                 double FreqRes;

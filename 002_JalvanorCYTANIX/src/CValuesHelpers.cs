@@ -95,7 +95,7 @@ namespace Jalvanor.CYTANIX
             {
                 // ProbeEmaxA is held in V/m. It is converted into the unit the dataset was stored
                 // in, so that it can be compared directly with RssRT.
-                double dLimitValue = CSharedObjects.UnitConversion(dshNor.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshNor.Unit);
+                double dLimitValue = CSharedObjects.UnitConversion(dshNor.ProbeEmaxA, teNBM.Nbm_V2_m2, dshNor.Unit);
             
                 if (dshNor.RssRT > dLimitValue)
                 {
@@ -267,7 +267,7 @@ namespace Jalvanor.CYTANIX
 
             // The probe limit is converted from V/m into the stored unit, so that all five stored
             // values can be compared without conversion.
-            double dLimitValue = CSharedObjects.UnitConversion(dshXYZ.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshXYZ.Unit);
+            double dLimitValue = CSharedObjects.UnitConversion(dshXYZ.ProbeEmaxA, teNBM.Nbm_V2_m2, dshXYZ.Unit);
 
             if (dshXYZ.RssRT > dLimitValue)
             {
@@ -393,7 +393,7 @@ namespace Jalvanor.CYTANIX
             // against the range limit.
             if (false == dshMON.IsShapedProbe)
             {
-                double dLimitValue = CSharedObjects.UnitConversion(dshMON.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshMON.Unit);
+                double dLimitValue = CSharedObjects.UnitConversion(dshMON.ProbeEmaxA, teNBM.Nbm_V2_m2, dshMON.Unit);
 
                 if (dshMON.RssAct > dLimitValue)
                 {
@@ -681,9 +681,9 @@ namespace Jalvanor.CYTANIX
                 limitVal = double.MaxValue;
             else
                 if (isPeakDisplay)
-                    limitVal = CSharedObjects.UnitConversion(dshHST.ProbeEmaxA, teNBM.ResultUnit_V_per_m, teNBM.ResultUnit_Vm);
+                    limitVal = CSharedObjects.UnitConversion(dshHST.ProbeEmaxA, teNBM.Nbm_V2_m2, teNBM.Nbm_V2_m2);
                 else
-                    limitVal = CSharedObjects.UnitConversion(dshHST.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshHST.Unit);
+                    limitVal = CSharedObjects.UnitConversion(dshHST.ProbeEmaxA, teNBM.Nbm_V2_m2, dshHST.Unit);
 
             // XMax,XMin checked for inside
             double Interval = dshHST.Interval;
@@ -843,7 +843,7 @@ namespace Jalvanor.CYTANIX
                                 strColumns[nResultColumns++] = Enum.GetName(typeof(teNBM), subds.OverloadE);
                             // Peak
                             dVal = CSharedObjects.UnitConversion(
-                                dshHST.TempPostAvgValues[nsds - i - 1], teNBM.ResultUnit_Vm, dshHST.TempUnit);
+                                dshHST.TempPostAvgValues[nsds - i - 1], teNBM.Nbm_V2_m2, dshHST.TempUnit);
                             strColumns[nResultColumns++] = CSharedObjects.TriadValueToString(
                                 dVal, dshHST.TempUnit, dshHST.TempResultsFormat);
                         }
@@ -962,7 +962,7 @@ namespace Jalvanor.CYTANIX
             if (eProbe)
                 limitVal = double.MaxValue;
             else
-                limitVal = CSharedObjects.UnitConversion(dshSPA.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshSPA.Unit);
+                limitVal = CSharedObjects.UnitConversion(dshSPA.ProbeEmaxA, teNBM.Nbm_V2_m2, dshSPA.Unit);
 
             if (nsds < 1)
             {
@@ -1046,7 +1046,7 @@ namespace Jalvanor.CYTANIX
                     else
                         cValues[i] = new string[3];
                 }
-                // For field-strength probes, each reading is converted to ResultUnit_Vm before it
+                // For field-strength probes, each reading is converted to V/m (Nbm_V2_m2) before it
                 // is added, so all positions are averaged in one unit. The mean is converted to
                 // the display unit only once, afterwards. Two readings of 2 and 4 V/m average to 3
                 // V/m. Shaped-probe percentages are averaged as they are.
@@ -1059,7 +1059,7 @@ namespace Jalvanor.CYTANIX
                     }
                     else
                     {
-                        double d = CSharedObjects.UnitConversion(subds1.Rss, dshSPA.Unit, teNBM.ResultUnit_Vm);
+                        double d = CSharedObjects.UnitConversion(subds1.Rss, dshSPA.Unit, teNBM.Nbm_V2_m2);
                         sum += d;
                     }
                     cValues[i][CVHConst.ColumnIndex0] = i.ToString();
@@ -1105,7 +1105,7 @@ namespace Jalvanor.CYTANIX
                 else
                 {
                     double dOutVal;
-                    dOutVal = CSharedObjects.UnitConversion(sum, teNBM.ResultUnit_Vm, dshSPA.TempUnit);
+                    dOutVal = CSharedObjects.UnitConversion(sum, teNBM.Nbm_V2_m2, dshSPA.TempUnit);
                     cValues[0][2] = CSharedObjects.TriadValueToString(dOutVal, dshSPA.TempUnit, dshSPA.TempResultsFormat);
                 }
                 // The average row has no single position, so its GPS cells are left empty.
@@ -1227,13 +1227,13 @@ namespace Jalvanor.CYTANIX
                 limitVal = double.MaxValue;
             else
             {
-                // Post-average values are compared in ResultUnit_Vm, the unit they are converted
+                // Post-average values are compared in V/m (Nbm_V2_m2), the unit they are converted
                 // from when displayed. The statistics stored with each sample are compared in the
                 // stored unit.
                 if (isPeakDisplay)
-                    limitVal = CSharedObjects.UnitConversion(dshTIM.ProbeEmaxA, teNBM.ResultUnit_V_per_m, teNBM.ResultUnit_Vm);
+                    limitVal = CSharedObjects.UnitConversion(dshTIM.ProbeEmaxA, teNBM.Nbm_V2_m2, teNBM.Nbm_V2_m2);
                 else
-                    limitVal = CSharedObjects.UnitConversion(dshTIM.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshTIM.Unit);
+                    limitVal = CSharedObjects.UnitConversion(dshTIM.ProbeEmaxA, teNBM.Nbm_V2_m2, dshTIM.Unit);
             }
             for (int i = 0; i < nsds; i++)
             {
@@ -1334,10 +1334,10 @@ namespace Jalvanor.CYTANIX
                     {
                         if (resAsPeak)
                         {
-                            // Post-average values are held in ResultUnit_Vm, so they are converted
+                            // Post-average values are held in V/m (Nbm_V2_m2), so they are converted
                             // from that unit and not from the stored unit.
                             dVal = CSharedObjects.UnitConversion(dshTIM.TempPostAvgValuesE[i],
-                                 teNBM.ResultUnit_Vm, dshTIM.TempUnit);
+                                 teNBM.Nbm_V2_m2, dshTIM.TempUnit);
                             strColumns[nResultColumns++] = CSharedObjects.TriadValueToString(
                                 dVal, dshTIM.TempUnit, dshTIM.TempResultsFormat);
                         }
@@ -1489,7 +1489,7 @@ namespace Jalvanor.CYTANIX
             if (eProbe)
                 limitVal = double.MaxValue;
             else
-                limitVal = CSharedObjects.UnitConversion(dshCON.ProbeEmaxA, teNBM.ResultUnit_V_per_m, dshCON.Unit);
+                limitVal = CSharedObjects.UnitConversion(dshCON.ProbeEmaxA, teNBM.Nbm_V2_m2, dshCON.Unit);
             
             // StoringTime - first value is 1
             for (int i = 0; i < nsds; i++)
@@ -1898,7 +1898,7 @@ namespace Jalvanor.CYTANIX
 
             dVal = CSharedObjects.UnitConversionEHP(dshLFS.RssRT, dshLFS.Unit, dshLFS.TempUnit);
             sKey = CSharedObjects.TriadValueToString(dVal, dshLFS.TempUnit, dshLFS.TempResultsFormat);
-            if (dshLFS.FreqMode == teNBM.Wideband)
+            if (dshLFS.FreqMode == teNBM.WIDEBAND)
             {
                 tableCaption[1] = sKey;
                 tableCaption[3] = "-";
@@ -2114,7 +2114,7 @@ namespace Jalvanor.CYTANIX
 
             dVal = CSharedObjects.UnitConversionEHP(dshLFST.RssRT, dshLFST.Unit, dshLFST.TempUnit);
             sKey = CSharedObjects.TriadValueToString(dVal, dshLFST.TempUnit, dshLFST.TempResultsFormat);
-            if (dshLFST.FreqMode == teNBM.Wideband)
+            if (dshLFST.FreqMode == teNBM.WIDEBAND)
             {
                 tableCaption[1] = sKey;
                 tableCaption[3] = "-";
@@ -2447,7 +2447,7 @@ namespace Jalvanor.CYTANIX
                         dVal, dshLFT.TempUnit, dshLFT.TempResultsFormat);
                     // In wideband mode there is no peak frequency, so the frequency cell shows a
                     // label instead.
-                    if (dshLFT.FreqMode == teNBM.Wideband)
+                    if (dshLFT.FreqMode == teNBM.WIDEBAND)
                         strColumns[nResultColumns++] = CDictionary.GetDictionaryEntry("ColumnDSValuesWideband");
                     else
                         strColumns[nResultColumns++] = CSharedObjects.FreqToVariableTriadStringEHP(dshLFT.Span, subds.PeakFreq);

@@ -1,9 +1,6 @@
 using System;
 using System.Windows.Forms;
-using JalvanorCommunication;
 using Jalvanor;
-using Jalvanor.CommunicationProtocol.NBM;
-using Jalvanor.Statistics;
 using Jalvanor.Datasets.NBM;
 using Jalvanor.Constants.NBM;
 using Jalvanor.Communication;
