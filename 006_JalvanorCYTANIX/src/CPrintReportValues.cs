@@ -367,7 +367,7 @@ namespace Jalvanor.CYTANIX
             // GPS columns appear only when the application shows them and the record carries GPS.
             // This is the same test that forces landscape in IsPrintReportLandscape.
             bool bWithGPS = CApplicationSettings.GPSDataSubDatasetsVisible && Dataset.DatasetHeader.HasGPS;
-            bool bWithExpValue = Dataset.DatasetHeader.TempGraphResultsDisplay == teNBM.CTemperaturePrintDisplay_ExpValSigma;
+            bool bWithExpValue = Dataset.DatasetHeader.TempGraphResultsDisplay == teNBM.Logging_RMS_Values;
 
             // Seitenlänge
             float fHeight;
@@ -735,7 +735,7 @@ namespace Jalvanor.CYTANIX
                 fHeight = e.PageSettings.PrintableArea.Height;
 
             bool bWithGPS = CApplicationSettings.GPSDataSubDatasetsVisible && Dataset.DatasetHeader.HasGPS;
-            bool bWithExpValue = Dataset.DatasetHeader.TempGraphResultsDisplay == teNBM.CTemperaturePrintDisplay_ExpValSigma;
+            bool bWithExpValue = Dataset.DatasetHeader.TempGraphResultsDisplay == teNBM.Logging_RMS_Values;
 
 			CDatasetHeaderTIM DatasetHeader = (CDatasetHeaderTIM)(Dataset.DatasetHeader);
 

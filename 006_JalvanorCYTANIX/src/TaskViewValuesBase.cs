@@ -609,7 +609,7 @@ namespace Jalvanor.CYTANIX
 
 			// The minute view has one wide value column. The other views have eight value columns,
 			// some of them with N2 number formatting.
-			if (dshHST_RM2.TempGraphResultsDisplay == teNBM.Minute)
+			if (dshHST_RM2.TempGraphResultsDisplay == teNBM.Logging_RMS_Values)
 			{
 				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
 				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
@@ -809,7 +809,7 @@ namespace Jalvanor.CYTANIX
 			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
 			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
 			// The minute view shows one wide value column. The other views show three.
-			if (dshTIM.TempGraphResultsDisplay == teNBM.Minute)
+			if (dshTIM.TempGraphResultsDisplay == teNBM.Logging_RMS_Values)
 				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
 			else
 			{
@@ -1389,7 +1389,7 @@ namespace Jalvanor.CYTANIX
 			// The header is checked before and after the change. If either the old or the new view
 			// is one of these four, the column layout may differ, so the tables are marked stale.
 			if (m_DatasetToDisplay != null)
-				if (m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Minute ||
+				if (m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Logging_RMS_Values ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Mean ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Maximum ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Minimum)
@@ -1403,7 +1403,7 @@ namespace Jalvanor.CYTANIX
 		void HandleGraphResultsDisplayChanged(EventArgs e)
 		{
 			if (m_DatasetToDisplay != null)
-				if (m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Minute ||
+				if (m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Logging_RMS_Values ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Mean ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Maximum ||
 					m_DatasetToDisplay.DatasetHeader.TempGraphResultsDisplay == teNBM.Minimum)
