@@ -845,6 +845,7 @@ namespace Jalvanor.CYTANIX
             DefaultDictionary.Add("labelTimeScale", "Time Scale");
             DefaultDictionary.Add("labelDisplay", "Display");
             DefaultDictionary.Add("labelResultType", "Result Type");
+            DefaultDictionary.Add(teNBM.Result_Type.ToString(), "Result Type");
             DefaultDictionary.Add("labelAveragingTime", "Averaging Time");
             DefaultDictionary.Add("labelGeneralSettings", "General Settings");
             DefaultDictionary.Add("labelFrequencyCorrection", "Correction Frequency");
