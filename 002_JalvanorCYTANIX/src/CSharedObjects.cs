@@ -94,6 +94,7 @@ namespace Jalvanor.CYTANIX
         public static event CommSequenceStartingDelegate CommSequenceStarting;
         public static void OnCommSequenceStarting()
         {
+            CommSequenceStarted = true;
             if (CommSequenceStarting != null)
                 CommSequenceStarting(EventArgs.Empty);
         }
@@ -101,6 +102,7 @@ namespace Jalvanor.CYTANIX
         public static event CommSequenceEndedDelegate CommSequenceEnded;
         public static void OnCommSequenceEnded()
         {
+            CommSequenceStarted = false;
             if (CommSequenceEnded != null)
                 CommSequenceEnded(EventArgs.Empty);
         }
