@@ -40,8 +40,6 @@ namespace Jalvanor.DeviceCommunication.NBM
         public event PortErrorDelegate PortError;
         public event NoDeviceFoundDelegate NoDeviceFound;
         public event ReadParseErrorDelegate ReadParseError;
-        public event CommandSentDelegate CommandSent;
-        public event DataReceivedDelegate DataReceived;
         #endregion
 
         public CCommunicationManager()
@@ -260,7 +258,6 @@ namespace Jalvanor.DeviceCommunication.NBM
                     }
                     return;
                 }
-                Raise(() => CommandSent?.Invoke(this, new CommandSentEventArgs()));
                 if (cmd.CmdRespGroup == teCmdRespGroup.WITHOUT_RESP)
                     continue;
 
@@ -273,11 +270,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                     ReadParseError?.Invoke(this, EventArgs.Empty);
                 };
                 resp.ParseError += onParseError;
-                Raise(() =>
-                {
-                    DataReceived?.Invoke(this, EventArgs.Empty);
-                    resp.ResponseHandler?.Invoke(resp);
-                });
+                Raise(() => resp.ResponseHandler?.Invoke(resp));
             }
         }
 

@@ -270,7 +270,7 @@ namespace Jalvanor.Stubs.Meter
             using (Bitmap bmp = new Bitmap(nWidth, nHeight))
             using (Graphics g = Graphics.FromImage(bmp))
             using (Font font = new Font(FontFamily.GenericSansSerif, nHeight / 8f, GraphicsUnit.Pixel))
-            using (Font fontValue = new Font(FontFamily.GenericSansSerif, nHeight / 4f, FontStyle.Bold, GraphicsUnit.Pixel))
+            using (Font fontValue = new Font(FontFamily.GenericSansSerif, nHeight / 5f, FontStyle.Bold, GraphicsUnit.Pixel))
             using (BinaryWriter w = new BinaryWriter(new MemoryStream(abBmp)))
             {
                 g.Clear(Color.White);
