@@ -9,8 +9,21 @@ Public Module Program
     Public Sub Main()
         Application.EnableVisualStyles()
         CApplicationSettings.Load()
-        Application.Run(New MainForm())
+        CSharedObjects.IsWordAvailable = CanCreate("Word.Application")
+        CSharedObjects.IsExcelAvailable = CanCreate("Excel.Application")
+        Application.Run(New MainForm(Environment.GetCommandLineArgs().Skip(1).ToArray()))
         CApplicationSettings.Save()
     End Sub
+
+    ''' <summary>
+    ''' True if an object of the given ProgID can be created.
+    ''' </summary>
+    Private Function CanCreate(ByVal strProgID As String) As Boolean
+        Try
+            Return CreateObject(strProgID) IsNot Nothing
+        Catch
+            Return False
+        End Try
+    End Function
 
 End Module
