@@ -94,8 +94,12 @@ Friend Class CWordInfo
             RowNo = RowNo + 1
             TextLine = CDictionary.GetDictionaryEntry("labelDSHeaderModel")
             TextCaption = CDictionary.GetDictionaryEntry("labelDSHeaderSN")
-            ' CType throws InvalidCastException if the header is not a CDatasetHeaderHST_RM2.
-            DevModelSN = "RadMan 2" + CType(Header, Datasets.NBM.CDatasetHeaderHST_RM2).DeviceType.ToString()
+            ' RM2 headers name the model with their device type; other headers by their product name.
+            If TypeOf Header Is Datasets.NBM.CDatasetHeaderHST_RM2 Then
+                DevModelSN = "RadMan 2" + CType(Header, Datasets.NBM.CDatasetHeaderHST_RM2).DeviceType.ToString()
+            Else
+                DevModelSN = Header.DeviceProductName
+            End If
             TextLine = TextLine + vbTab + DevModelSN + vbCrLf
             TextLine = TextLine & TextCaption & vbTab & Header.DeviceSerialNumber
             TableDeviceInfo.Cell(RowNo, 1).Range.InsertAfter(TextLine)

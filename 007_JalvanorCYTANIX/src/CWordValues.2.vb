@@ -19,8 +19,8 @@ Partial Friend Class CWordValues
     Private Sub ValuesXYZ(ByRef Dataset As CDataset, ByRef objApp As Object, ByRef objDoc As Object)
 
         Dim ColumnCaptions() As String
-        Dim ColumnValues(,) As String
-        Dim DataTypes(,) As Byte = Nothing
+        Dim ColumnValues()() As String
+        Dim DataTypes()() As Byte = Nothing
 
 
         ' CType throws InvalidCastException when the header is not a CDatasetHeaderXYZ, so only
@@ -66,8 +66,8 @@ Partial Friend Class CWordValues
 
 
         Dim ColumnCaptions() As String
-        Dim ColumnValues(,) As String
-        Dim DataTypesMON() As Byte = Nothing
+        Dim ColumnValues()() As String
+        Dim DataTypesMON()() As Byte = Nothing
 
         ' The cast throws unless the header is a CDatasetHeaderMON.
         With CType(Dataset.DatasetHeader, CDatasetHeaderMON)

@@ -16,7 +16,7 @@ Partial Friend Class CWordValues
         '.. temporary setting zum Anzeigen der GPS Daten
         tempGPSData = CApplicationSettings.GPSDataSubDatasetsVisible And DatasetHeaderTIM.HasGPS
         '.. temporary flag for display of the FS and PA/P/T
-        tempGraphResultsDisplay = DatasetHeaderTIM.TempGraphResultsDisplay = teNBM.FSabs
+        tempGraphResultsDisplay = DatasetHeaderTIM.TempGraphResultsDisplay = teNBM.Logging_RMS_Values
 
         ColumnCaptionStrings = CValuesHelpers.GetColumnCaptionStringsT1(DatasetHeaderTIM, tempGPSData)
         ColumnValueStrings = CValuesHelpers.GetColumnValueStringsT1(DatasetHeaderTIM, Dataset.SubDatasets, ColumnUnitStrings, tempGPSData)

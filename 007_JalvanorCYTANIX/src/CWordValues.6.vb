@@ -35,7 +35,7 @@ Partial Class CWordValues
                                          DeviceHeader.HasGPS
         ' A ranged dataset gets one extra caption part, one extra tab stop and one extra value
         ' column.
-        Dim isRanged As Boolean = (DeviceHeader.StoreRange = teNBM.DeviceRange)
+        Dim isRanged As Boolean = (DeviceHeader.StoreRange = teNBM.CConstStoreMode_Range)
 
         Dim ColumnCaptions() As String = CValuesHelpers.GetColumnCaptionStringsC1(DeviceHeader, isRanged, withGPSDatasets)
         Dim ColumnValues()() As String = CValuesHelpers.GetColumnValueStringsC1(DeviceHeader, Dataset.SubDatasets, isRanged, encasingUnderCondition, withGPSDatasets)

@@ -69,8 +69,8 @@ Partial Friend Class CWordValues
             .TabStops.Add(Position:=TabPos, Alignment:=Word.WdTabAlignment.wdAlignTabRight)
         End With
 
-        Me.ColumnCaptionsHelper(objDoc, ColumnCaptionSets)
-        Me.ColumnValuesHelper(objDoc, ColumnValueSets, , , Dataset.CountSubDataset, ColValueColors, 1)
+        Me.ColumnCaptionsHelper(objDoc, ColumnCaptionSets, False, False)
+        Me.ColumnValuesHelper(objDoc, ColumnValueSets, False, False, Dataset.CountSubDataset, ColValueColors, 1)
     End Sub
 
     ''' <summary>
@@ -156,7 +156,7 @@ Partial Friend Class CWordValues
         If (ColumnHasGPSAltitude) Then
             Me.ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionSets, ColumnValueSets, True, DatasetHeader.HasValidGPSAltitude, Dataset.CountSubDataset, ColorSets, 3)
         Else
-            Me.ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionSets, ColumnValueSets, , , Dataset.CountSubDataset, ColorSets, 3)
+            Me.ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionSets, ColumnValueSets, False, False, Dataset.CountSubDataset, ColorSets, 3)
         End If
 
     End Sub

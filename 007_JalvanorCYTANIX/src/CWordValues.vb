@@ -11,18 +11,18 @@ Partial Friend Class CWordValues
 #Region "Open Dataset"
 
   ''' <summary>
-  ''' Landscape for LF3, BB and LFM, and for BB, hyperlog60180 or TruNet with GPS when GPS
+  ''' Landscape for LF3, HRM and LFM, and for HRM, TIM or SPA with GPS when GPS
   ''' sub-datasets are shown.
   ''' </summary>
   Private Function IsLandscape(ByRef Dataset As Datasets.NBM.CDataset) As Boolean
 
     Dim Landscape As Object = False
 
-    If (CApplicationSettings.GPSDataSubDatasetsVisible) AndAlso (Dataset.DatasetHeader.DatasetType = teNBM.BB Or Dataset.DatasetHeader.DatasetType = teNBM.hyperlog60180 Or Dataset.DatasetHeader.DatasetType = teNBM.TruNet) AndAlso (Dataset.DatasetHeader.HasGPS) Then
+    If (CApplicationSettings.GPSDataSubDatasetsVisible) AndAlso (Dataset.DatasetHeader.DatasetType = teNBM.HRM Or Dataset.DatasetHeader.DatasetType = teNBM.TIM Or Dataset.DatasetHeader.DatasetType = teNBM.SPA) AndAlso (Dataset.DatasetHeader.HasGPS) Then
       Landscape = True
     End If
 
-    If Dataset.DatasetHeader.DatasetType = teNBM.LF3 Or Dataset.DatasetHeader.DatasetType = teNBM.BB Or Dataset.DatasetHeader.DatasetType = teNBM.LFM Then
+    If Dataset.DatasetHeader.DatasetType = teNBM.LF3 Or Dataset.DatasetHeader.DatasetType = teNBM.HRM Or Dataset.DatasetHeader.DatasetType = teNBM.LFM Then
       Landscape = True
     End If
 
@@ -43,8 +43,8 @@ Partial Friend Class CWordValues
       Caption = CDictionary.GetDictionaryEntry("TVValuesReportCaption")
       SectionHeader(objApp, objDoc, Caption, True, Landscape)
 
-      ' The layout follows DatasetFineType; LOG and BB reuse the HST layout, and other types get
-      ' only the section header.
+      ' The layout follows DatasetFineType; the RM2 history fine types (HRM, NO, R1, R2) share the
+      ' HST layout, and other types get only the section header.
       Select Case Dataset.DatasetHeader.DatasetFineType
         Case teNBM.N1
           ValuesN1(Dataset, objApp, objDoc)
@@ -52,11 +52,11 @@ Partial Friend Class CWordValues
           ValuesXYZ(Dataset, objApp, objDoc)
         Case teNBM.MON
           ValuesMON(Dataset, objApp, objDoc)
-        Case teNBM.HST
+        Case teNBM.HRM
           ValuesHST(Dataset, objApp, objDoc)
-        Case teNBM.LOG
+        Case teNBM.R1, teNBM.R2
           ValuesHST(Dataset, objApp, objDoc)
-        Case teNBM.BB
+        Case teNBM.NO
           ValuesHST(Dataset, objApp, objDoc)
         Case teNBM.S1
           ValuesS1(Dataset, objApp, objDoc)
@@ -70,7 +70,7 @@ Partial Friend Class CWordValues
           ValuesLFM(Dataset, objApp, objDoc)
         Case teNBM.LFS
           ValuesLFS(Dataset, objApp, objDoc)
-        Case teNBM.LFST
+        Case teNBM.LFP
           ValuesLFST(Dataset, objApp, objDoc)
         Case teNBM.LFT
           ValuesLFT(Dataset, objApp, objDoc)

@@ -116,12 +116,13 @@ namespace WordStandIn
 			Ch at = m_Chars[p];
 			int mark = p;
 			while (!IsMark(m_Chars[mark].C)) mark++;
+			List<float[]> tabs = m_Chars[mark].Tabs;
 			int section = 0;
 			for (int i = 0; i < p; i++) if (m_Chars[i].C == '\f') section++;
 			for (int i = 0; i < text.Length; i++)
 			{
 				Ch ch = new Ch { C = text[i], F = at.F, T = table ?? at.T };
-				if (IsMark(ch.C)) ch.Tabs = new List<float[]>(m_Chars[mark].Tabs);
+				if (IsMark(ch.C)) ch.Tabs = new List<float[]>(tabs);
 				if (ch.C == '\f') m_Sections.Insert(section, m_Sections[section].Copy());
 				m_Chars.Insert(p + i, ch);
 			}
