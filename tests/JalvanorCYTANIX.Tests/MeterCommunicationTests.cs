@@ -25,18 +25,19 @@ namespace Jalvanor.CYTANIX.Tests
 
             public CMeterRun()
             {
+                Assert.True((Environment.GetEnvironmentVariable("LD_PRELOAD") ?? "").Contains("libptyshim"), "run the tests with LD_PRELOAD=stubs/Meter/bin/libptyshim.so");
                 string strDir = AppDomain.CurrentDomain.BaseDirectory;
                 while (!Directory.Exists(Path.Combine(strDir, "stubs", "Meter")))
                     strDir = Path.GetDirectoryName(strDir.TrimEnd('/'));
                 strDir = Path.Combine(strDir, "stubs", "Meter");
-                Process.Start("sh", "\"" + strDir + "/start-meter.sh\" build").WaitForExit();
+                Start("sh", "\"" + strDir + "/start-meter.sh\" build").WaitForExit();
                 int n = 40;
                 while (File.Exists("/dev/ttyUSB" + n))
                     n++;
                 Port = "/dev/ttyUSB" + n;
                 string strFar = "/tmp/cytanix-meter" + n;
                 File.Delete(Port);
-                Socat = Process.Start("socat", "pty,raw,echo=0,link=" + Port + " pty,raw,echo=0,link=" + strFar);
+                Socat = Start("socat", "pty,raw,echo=0,link=" + Port + " pty,raw,echo=0,link=" + strFar);
                 for (int i = 0; i < 50 && !(File.Exists(Port) && File.Exists(strFar)); i++)
                     Thread.Sleep(100);
                 ManualResetEventSlim ready = new ManualResetEventSlim();
@@ -45,12 +46,19 @@ namespace Jalvanor.CYTANIX.Tests
                 Meter.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.Contains("ready")) ready.Set(); };
                 Meter.Start();
                 Meter.BeginOutputReadLine();
-                Assert.True(ready.Wait(20000), "stand-in did not start");
-
                 SynchronizationContext.SetSynchronizationContext(null);
                 Manager = new CCommunicationManager();
                 Manager.Disconnected += (s, e) => Disconnected.Set();
-                Assert.True(Connect(Port, false), "no connection: run the tests with LD_PRELOAD=stubs/Meter/bin/libptyshim.so");
+                if (!ready.Wait(20000) || !Connect(Port, false))
+                {
+                    Dispose();
+                    Assert.Fail("the stand-in did not start or answer on " + Port);
+                }
+            }
+
+            private static Process Start(string strFile, string strArgs)
+            {
+                return Process.Start(new ProcessStartInfo(strFile, strArgs) { UseShellExecute = false });
             }
 
             public bool Connect(string strPort, bool fAutoScan)
@@ -77,7 +85,7 @@ namespace Jalvanor.CYTANIX.Tests
                 Manager.Disconnect();
                 if (!Meter.HasExited)
                     Meter.Kill();
-                Process.Start("kill", Socat.Id.ToString()).WaitForExit();
+                Start("kill", Socat.Id.ToString()).WaitForExit();
             }
         }
 
