@@ -13,6 +13,7 @@ dir=$(cd "$(dirname "$0")" && pwd)
 device=${1:-RM2}; n=${2:-0}; data=${3:-$dir/rm2-memory.txt}
 port=/dev/ttyUSB$n; far=/tmp/cytanix-meter$n
 [ -L $port ] && [ ! -e $port ] && rm -f $port
+[ -e $port ] && { echo "$port is in use: choose another n" >&2; exit 1; }
 socat pty,raw,echo=0,link=$port pty,raw,echo=0,link=$far &
 socat_pid=$!
 trap 'kill $meter_pid $socat_pid 2>/dev/null' EXIT INT TERM
