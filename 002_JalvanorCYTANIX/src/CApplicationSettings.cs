@@ -63,6 +63,8 @@ namespace Jalvanor.CYTANIX
 		public static bool PrintReportComment { get; set; } = true;
 		/// <summary>Position of the information section in the report.</summary>
 		public static int PrintReportInfoOrder { get; set; } = 1;
+		/// <summary>The dataset archive file.</summary>
+		public static string DatasetArchiveFile { get; set; } = Path.Combine(Path.GetDirectoryName(SettingsFile), "Datasets.rmd");
 
 		#endregion
 

@@ -88,7 +88,7 @@ namespace Jalvanor.CYTANIX
 			m_StatusStrip.Items.AddRange(new ToolStripItem[] { m_StatusLabel, m_StatusProgress });
 			Controls.AddRange(new Control[] { m_PanelTask, panelDock, m_BarToolBar, m_PanelTasks, m_StatusStrip });
 
-			m_aTasks = new TaskViewContainerBase[] { new TaskViewContainerDatalogger(), new TaskViewContainerConfig() };
+			m_aTasks = new TaskViewContainerBase[] { new TaskViewContainerDatalogger(), new TaskViewContainerDatabase(), new TaskViewContainerConfig() };
 			foreach (TaskViewContainerBase task in m_aTasks)
 			{
 				TaskViewContainerBase taskToActivate = task;
@@ -114,6 +114,8 @@ namespace Jalvanor.CYTANIX
 				CSharedObjects.CommManager = new CCommunicationManager();
 			if (CSharedObjects.DatasetArchive == null)
 				CSharedObjects.DatasetArchive = new CDatasetArchive();
+			if (!CSharedObjects.DatasetArchive.IsOpened)
+				CSharedObjects.DatasetArchive.Open(CApplicationSettings.DatasetArchiveFile);
 		}
 
 		#endregion

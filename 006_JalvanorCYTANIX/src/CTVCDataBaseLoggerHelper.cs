@@ -1,7 +1,12 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
+using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Media;
+using System.Text;
+using System.Windows.Forms;
 using Jalvanor.Datasets.NBM;
 
 namespace Jalvanor.CYTANIX
@@ -18,6 +23,10 @@ namespace Jalvanor.CYTANIX
 		/// Getter of the datasets to export: Reset starts over; null means no more datasets.
 		/// </summary>
 		public delegate CDataset GetNextDatasetForExportDelegate(bool Reset);
+		/// <summary>
+		/// An export of the datasets a getter hands out.
+		/// </summary>
+		public delegate void ExportDatasetsDelegate(GetNextDatasetForExportDelegate GetNextDataset);
 
 		private static SoundPlayer m_SoundPlayer;
 
@@ -68,18 +77,89 @@ namespace Jalvanor.CYTANIX
 
 		#endregion
 
-		#region Export and report (filled by the export issues)
+		#region Export and report
 
+		/// <summary>
+		/// Asks for the file and writes each dataset the getter hands out to it.
+		/// </summary>
 		public static void ExportDatasetsToCSV(GetNextDatasetForExportDelegate GetNextDataset)
 		{
+			SaveFileDialog sfd = new SaveFileDialog();
+			sfd.Title = CDictionary.GetDictionaryEntry("buttonItemExportCSV");
+			sfd.Filter = "CSV (*.csv)|*.csv";
+			if (sfd.ShowDialog() != DialogResult.OK)
+				return;
+			WriteDatasetsToCSV(sfd.FileName, GetNextDataset);
+			OKBox.ShowDialog(CDictionary.GetDictionaryEntry("DatasetsExportedText"), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Info);
 		}
+
+		/// <summary>
+		/// Writes the export rows of each dataset, separated by the culture's list separator (cells holding it
+		/// are quoted), with an empty line after each dataset.
+		/// </summary>
+		public static void WriteDatasetsToCSV(string FileName, GetNextDatasetForExportDelegate GetNextDataset)
+		{
+			string strSep = CultureInfo.CurrentCulture.TextInfo.ListSeparator;
+			Func<string, string> Cell = s => s != null && (s.Contains(strSep) || s.Contains("\"")) ? "\"" + s.Replace("\"", "\"\"") + "\"" : s;
+			using (StreamWriter sw = new StreamWriter(FileName, false, Encoding.UTF8))
+				for (CDataset ds = GetNextDataset(true); ds != null; ds = GetNextDataset(false))
+				{
+					foreach (string[] astrRow in GetExportRows(ds))
+						sw.WriteLine(string.Join(strSep, astrRow.Select(Cell)));
+					sw.WriteLine();
+				}
+		}
+
+		/// <summary>
+		/// The Word export; the program sets it at start (it is written in VB).
+		/// </summary>
+		public static ExportDatasetsDelegate WordExport;
 
 		public static void OpenDatasetsInWord(GetNextDatasetForExportDelegate GetNextDataset)
 		{
+			WordExport(GetNextDataset);
 		}
 
+		/// <summary>
+		/// Opens the datasets in a new Excel workbook, one worksheet per dataset holding its export rows, and
+		/// shows Excel.
+		/// </summary>
 		public static void OpenDatasetsInExcel(GetNextDatasetForExportDelegate GetNextDataset)
 		{
+			// Visual Basic's CreateObject finds the application by its ProgID (also under Mono).
+			Type tInteraction = Type.GetType("Microsoft.VisualBasic.Interaction, Microsoft.VisualBasic, Version=10.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a");
+			dynamic objApp = tInteraction.GetMethod("CreateObject").Invoke(null, new object[] { "Excel.Application", "" });
+			dynamic objWorkbook = objApp.Workbooks.Add();
+			int nSheets = 0;
+			for (CDataset ds = GetNextDataset(true); ds != null; ds = GetNextDataset(false))
+			{
+				dynamic objSheet = ++nSheets == 1 ? objWorkbook.Worksheets[1] : objWorkbook.Worksheets.Add();
+				List<string[]> lstRows = GetExportRows(ds);
+				for (int r = 0; r < lstRows.Count; r++)
+					for (int c = 0; c < lstRows[r].Length; c++)
+						objSheet.Cells[r + 1, c + 1].Value = lstRows[r][c];
+			}
+			objApp.Visible = true;
+		}
+
+		/// <summary>
+		/// Rows of a dataset (RM2 history) as exported: its header lines (parameter name, value), then the table
+		/// caption, column captions and value strings the Values tab shows.
+		/// </summary>
+		private static List<string[]> GetExportRows(CDataset Dataset)
+		{
+			List<string[]> lstRows = new List<string[]>();
+			CGeneralHelpers.FillArrayParamNames(Dataset);
+			string[] astrValues = CGeneralHelpers.FillArrayParamValues(Dataset);
+			for (int i = 0; i < astrValues.Length; i++)
+				lstRows.Add(new string[] { CGeneralHelpers.astrParamNames[i], astrValues[i] });
+			CDatasetHeaderHST_RM2 dsh = (CDatasetHeaderHST_RM2)Dataset.DatasetHeader;
+			bool fGPSDataVisible = CApplicationSettings.GPSDataSubDatasetsVisible && dsh.HasGPS;
+			foreach (string strLine in CValuesHelpers.GetTableCaptionHST(dsh, Dataset.CountSubDataset).Split('\n'))
+				lstRows.Add(new string[] { strLine });
+			lstRows.Add(CValuesHelpers.GetColumnCaptionStringsHST(dsh, fGPSDataVisible));
+			lstRows.AddRange(CValuesHelpers.GetColumnValueStringsHST(dsh, Dataset.SubDatasets, fGPSDataVisible));
+			return lstRows;
 		}
 
 		public static void PrintReport(GetNextDatasetForExportDelegate GetNextDataset, bool Preview)

@@ -65,10 +65,22 @@ namespace Jalvanor.CYTANIX
 			this.ShowDialog();
 		}
 
-		protected override void OnShown(EventArgs e)
+		/// <summary>
+		/// Each time the box is shown (Shown is raised only the first time) the work runs once it is up, then
+		/// the box closes.
+		/// </summary>
+		protected override void OnVisibleChanged(EventArgs e)
 		{
-			base.OnShown(e);
-			m_Work();
+			base.OnVisibleChanged(e);
+			if (this.Visible && m_Work != null)
+				this.BeginInvoke(new MethodInvoker(RunWork));
+		}
+
+		private void RunWork()
+		{
+			MethodInvoker work = m_Work;
+			m_Work = null;
+			work();
 			this.Close();
 		}
 
