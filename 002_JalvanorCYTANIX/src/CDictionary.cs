@@ -85,6 +85,10 @@ namespace Jalvanor.CYTANIX
             DefaultDictionary.Add(teNBM.AlarmMode_AUDIO.ToString(), "AUDIO");
             DefaultDictionary.Add(teNBM.AlarmMode_VIBE.ToString(), "VIBE");
             DefaultDictionary.Add(teNBM.AlarmMode_BOTH.ToString(), "BOTH");
+            DefaultDictionary.Add(teNBM.ALARM_NORMAL.ToString(), "Normal");
+            DefaultDictionary.Add(teNBM.ALARM_SHAPED.ToString(), "Shaped");
+            DefaultDictionary.Add(teNBM.SPHERICAL.ToString(), "Spherical");
+            DefaultDictionary.Add(teNBM.PEAK.ToString(), "Peak");
 
 
             // Connection error texts. Each of the "Unable to maintain connection" messages is a

@@ -102,7 +102,8 @@ namespace Jalvanor.Setup.NBM
             Doc.DocumentElement.Attributes.Append( Attr );
 
             Attr = Doc.CreateAttribute( "FirmwareVersion" );
-            Attr.Value = FirmwareVersion.ToString( 3 );
+            // An unknown version is written as 0.1.0, the version LoadSetups gives an unknown file.
+            Attr.Value = ( FirmwareVersion ?? new Version( 0, 1, 0 ) ).ToString( 3 );
             Doc.DocumentElement.Attributes.Append( Attr );
 
             XmlElement SetupElement;

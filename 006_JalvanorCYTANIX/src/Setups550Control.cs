@@ -16,18 +16,40 @@ namespace Jalvanor.CYTANIX
 		private CSetup550[] m_aSetups550;
 		/// <summary>Firmware version of the shown setups, passed to SaveSetups.</summary>
 		private Version m_DisplayedSetupsFWVersion;
+		/// <summary>One row per command of the shown setups: setup number, SCPI command, value.</summary>
+		private ListView m_ListViewSetups = new ListView { Dock = DockStyle.Fill, View = View.Details, HeaderStyle = ColumnHeaderStyle.None, FullRowSelect = true, BackColor = System.Drawing.Color.White };
+
+		#endregion
+
+		#region Construction
+
+		public Setups550Control()
+		{
+			m_ListViewSetups.Columns.Add(string.Empty, 60);
+			m_ListViewSetups.Columns.Add(string.Empty, 300);
+			m_ListViewSetups.Columns.Add(string.Empty, 300);
+			Controls.Add(m_ListViewSetups);
+		}
 
 		#endregion
 
 		#region Methods
 
 		/// <summary>
-		/// Takes the setups of a file and shows them.
+		/// Takes the setups of a file and shows their commands and values.
 		/// </summary>
 		public void Open(CSetup550[] Setups, Version FWVersion)
 		{
 			m_aSetups550 = Setups;
 			m_DisplayedSetupsFWVersion = FWVersion;
+			m_ListViewSetups.Items.Clear();
+			for (int i = 0; i < Setups.Length; i++)
+				for (int j = 0; j < Setups[i].GetSetupLength(CSetup550Version.teReadWritePos.eREAD_WRITE_DATA); j++)
+				{
+					string strCmd, strValue;
+					Setups[i].GetValue(j, out strCmd, out strValue);
+					m_ListViewSetups.Items.Add(new ListViewItem(new string[] { (i + 1).ToString(), strCmd, strValue }));
+				}
 			SetupsDisplayState = TaskViewSetups.teSetupsDisplayState.LOADED_SETUP;
 			Owner.DisplayingSetup(this);
 		}

@@ -363,7 +363,7 @@ namespace Jalvanor.CYTANIX
             // The "RM2_" marker is inserted into the file name so that RM2 setup files are kept
             // apart from those of other products.
             CSetupSet.SaveSetups(CSetupSet.InsertProductNameInPath(FileName,"RM2_"),
-                new CSetup[] { this.m_CurrentSetupRM2 }, false, this.m_DisplayedSetupsFWVersion);
+                new CSetupRM2[] { this.m_CurrentSetupRM2 }, false, this.m_DisplayedSetupsFWVersion);
         }
 
         public void Open(CSetupRM2[] Setups, Version FWVersion)

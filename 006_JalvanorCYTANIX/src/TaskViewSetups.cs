@@ -51,7 +51,7 @@ namespace Jalvanor.CYTANIX
 
       m_520Control.Owner = this;
       m_520Control.Dock = DockStyle.Fill;
-      m_550Control.Visible = false;
+      m_520Control.Visible = false;
 
       m_RM2Control.Owner = this;
       m_RM2Control.Dock = DockStyle.Fill;
@@ -227,13 +227,20 @@ namespace Jalvanor.CYTANIX
 
       bool fNoDevice = false;
 
-      // Only a shown RM2 setup is sent. The user is warned when no RM2 is connected.
+      // The shown setup is sent to a connected device of its type. Otherwise the user is warned.
       if(m_RM2Control.Visible)
       {
         if(CSharedObjects.ConnectedDeviceIsRM2)
         {
           m_RM2Control.SendToDevice();
         }
+        else
+          fNoDevice = true;
+      }
+      else if(m_520Control.Visible)
+      {
+        if(CSharedObjects.ConnectedDeviceIs520 || CSharedObjects.ConnectedDeviceIs510)
+          m_520Control.SendToDevice();
         else
           fNoDevice = true;
       }
@@ -277,7 +284,7 @@ namespace Jalvanor.CYTANIX
       CSetup[] rgSetups;
       // LoadSetups also sets the device type used for the warning box. A null result means the
       // file could not be loaded, and nothing on screen changes.
-      rgSetups = CSetupSet.LoadSetups(openFileDialog.FileName,
+      rgSetups = CSetupSet.LoadSetups(FileName,
                                       out setupVersion,
                                       out m_strDeviceTypeFromActSetup);
       if(rgSetups != null)
@@ -301,7 +308,7 @@ namespace Jalvanor.CYTANIX
           return false;
         }
 
-        labelReadOutSetups.Text = this.openFileDialog.FileName;
+        labelReadOutSetups.Text = FileName;
 
         return true;
       }
@@ -336,9 +343,9 @@ namespace Jalvanor.CYTANIX
 
       panelMain.Visible = true;
 
-      // The RM2 control is not hidden here.
       m_550Control.Visible = false;
       m_520Control.Visible = false;
+      m_RM2Control.Visible = false;
 
       if(sender == m_550Control)
       {
