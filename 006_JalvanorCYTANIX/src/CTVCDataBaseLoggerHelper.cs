@@ -164,6 +164,22 @@ namespace Jalvanor.CYTANIX
 
 		public static void PrintReport(GetNextDatasetForExportDelegate GetNextDataset, bool Preview)
 		{
+			CPrintReport Report = new CPrintReport(GetNextDataset);
+			try
+			{
+				if (!Preview)
+					Report.Document.Print();
+				else
+					using (PrintPreviewDialog Dialog = new PrintPreviewDialog())
+					{
+						Dialog.Document = Report.Document;
+						Dialog.ShowDialog();
+					}
+			}
+			catch (Exception)
+			{
+				OKBox.ShowDialog(CDictionary.GetDictionaryEntry("PrintReportError"), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
+			}
 		}
 
 		#endregion
