@@ -88,7 +88,7 @@ namespace Jalvanor.CYTANIX
 			m_StatusStrip.Items.AddRange(new ToolStripItem[] { m_StatusLabel, m_StatusProgress });
 			Controls.AddRange(new Control[] { m_PanelTask, panelDock, m_BarToolBar, m_PanelTasks, m_StatusStrip });
 
-			m_aTasks = new TaskViewContainerBase[] { new TaskViewContainerDatalogger(), new TaskViewContainerDatabase(), new TaskViewContainerConfig() };
+			m_aTasks = new TaskViewContainerBase[] { new TaskViewContainerDatalogger(), new TaskViewContainerDatabase(), new TaskViewContainerMeas(), new TaskViewContainerConfig() };
 			foreach (TaskViewContainerBase task in m_aTasks)
 			{
 				TaskViewContainerBase taskToActivate = task;

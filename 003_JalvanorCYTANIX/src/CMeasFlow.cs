@@ -72,7 +72,6 @@ namespace Jalvanor.CYTANIX
         private int m_nTimeStepForAvg;
         private const int m_nMAX_AVG_BUFFER_SIZE = 900;
         private int m_nMaxAvgTime;
-        private bool m_fLockedMeas;
         // Korrekturfaktoren und und Dummyfaktoren
         private double m_rdCIBCyclusTime;
         // Messsdaten
@@ -244,19 +243,17 @@ namespace Jalvanor.CYTANIX
             m_fTimerRunning = false;
         }
         /// <summary>
-        /// Spins until the flag is free, then claims it. Every caller must release it with
-        /// ResetLocekdMeas on all paths, or the next caller spins forever.
+        /// Waits until no other thread holds the lock, then claims it; the holding thread may claim
+        /// it again, so an event handler may call the setters. Every caller must release it with
+        /// ResetLocekdMeas on all paths.
         /// </summary>
         private void CheckLockedMeas()
         {
-            while (m_fLockedMeas)
-            {
-            }
-            m_fLockedMeas = true;
+            System.Threading.Monitor.Enter(this);
         }
         private void ResetLocekdMeas()
         {
-            m_fLockedMeas = false;
+            System.Threading.Monitor.Exit(this);
         }
         /// <summary>
         /// An auto-stop record only ends the timer and is not queued. bFirstMeas clears every
@@ -357,6 +354,7 @@ namespace Jalvanor.CYTANIX
             {
                 switch (m_CProbeDataResp.ConnectionType)
                 {
+                    case teNBM.USB:
                     case teNBM.NBM_C2_ELECTRIC_WITH_PED:
                         m_sMeasData.sSensorResults.rdResultX = sCIB_Results.rdResult1 * m_rdKorrFact;
                         m_sMeasData.sSensorResults.rdResultY = sCIB_Results.rdResult2 * m_rdKorrFact;
@@ -386,6 +384,7 @@ namespace Jalvanor.CYTANIX
         {
             switch (m_CProbeDataResp.ConnectionType)
             {
+                case teNBM.USB:
                 case teNBM.NBM_C2_ELECTRIC_WITH_PED:
                     // In this mode RSS is the plain sum of the three corrected axis values, with
                     // no square root.
@@ -580,8 +579,8 @@ namespace Jalvanor.CYTANIX
         {
             m_sAvgResults.nTavg = nTAvg;
             // The number of presum blocks in the averaging window. Example: 60 s with 10 s blocks
-            // gives 6.
-            m_sAvgResults.nAvgSpan = m_sAvgResults.nTavg / m_nTimeStepForAvg;
+            // gives 6. The step is 0 above 10 Hz or before SetSampleRate; it then counts as 1.
+            m_sAvgResults.nAvgSpan = m_sAvgResults.nTavg / System.Math.Max(1, m_nTimeStepForAvg);
             ResetAvg();
         }
         private void ResetAvg()
@@ -998,11 +997,10 @@ namespace Jalvanor.CYTANIX
         {
             if (m_sZeroingVal.fAutoZero)
             {
-                // Adds one sample period per sample. The equality test only fires if the interval
-                // is an exact multiple of the period. Example: 60000 ms at 1000 ms fires every 60
-                // samples.
+                // Adds one sample period per sample and fires once the interval is reached. Example:
+                // 60000 ms at 1000 ms fires every 60 samples.
                 m_sZeroingVal.nActZeroInterval_ms = m_sZeroingVal.nActZeroInterval_ms + m_nSampleRateLiveMeas_ms;
-                if (m_sZeroingVal.nActZeroInterval_ms == m_sZeroingVal.nZeroInterval_ms)
+                if (m_sZeroingVal.nActZeroInterval_ms >= m_sZeroingVal.nZeroInterval_ms)
                 {
                     m_sZeroingVal.nActZeroInterval_ms = 0;
                     if (m_fTimerRunning)
