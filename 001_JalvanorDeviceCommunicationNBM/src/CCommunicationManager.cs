@@ -56,6 +56,12 @@ namespace Jalvanor.DeviceCommunication.NBM
             get { return m_Port != null; }
         }
 
+        /// <summary>Name of the port of the connection, null when not connected.</summary>
+        public string PortName
+        {
+            get { SerialPort port = m_Port; return port == null ? null : port.PortName; }
+        }
+
         public bool IsConnecting
         {
             get { return m_fConnecting; }

@@ -201,8 +201,8 @@ namespace Jalvanor.CYTANIX
 			CSharedObjects.StatusLineMessageChanged += s => m_StatusLabel.Text = s;
 			CSharedObjects.StatusLineProgressMarqueeModeChanged += f => m_StatusProgress.Visible = f;
 			CSharedObjects.DatasetArchiveInUseChanged += f => m_StatusLabel.Text = f ? CDictionary.GetDictionaryEntry("DSArchiveInUseText") : string.Empty;
-			CSharedObjects.CommSequenceStarting += e => { CSharedObjects.CommSequenceStarted = true; Cursor = Cursors.WaitCursor; };
-			CSharedObjects.CommSequenceEnded += e => { CSharedObjects.CommSequenceStarted = false; Cursor = Cursors.Default; };
+			CSharedObjects.CommSequenceStarting += e => Cursor = Cursors.WaitCursor;
+			CSharedObjects.CommSequenceEnded += e => Cursor = Cursors.Default;
 
 			CCommunicationManager cm = CSharedObjects.CommManager;
 			cm.Connected += CommManager_Connected;
@@ -227,6 +227,7 @@ namespace Jalvanor.CYTANIX
 		/// </summary>
 		private void CommManager_Connected(CCommunicationManager sender, ConnectedEventArgs e)
 		{
+			CApplicationSettings.LastSuccessfulCOMPort = sender.PortName;
 			CSharedObjects.OnCommSequenceStarting();
 			m_GetDeviceInfoCmd.ResponseHandler = r => CDeviceCalWarningRM2.DeviceCalWarning((CDeviceInfoRespRM2)r);
 			m_GetProbeInfoCmd.ResponseHandler = r =>

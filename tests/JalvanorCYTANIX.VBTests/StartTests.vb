@@ -9,8 +9,8 @@ Public Class StartTests
     <Fact>
     Public Sub StartReadsSettingsAndWritesThemBackOnExit()
         CApplicationSettings.SettingsFile = Path.Combine(Path.GetTempPath(), "CYTANIX_StartTest.xml")
-        File.WriteAllText(CApplicationSettings.SettingsFile, "<Settings><SelectedCOMPort>/dev/ttyUSB7</SelectedCOMPort></Settings>")
-        Dim strPortSeen As String = Nothing
+        File.WriteAllText(CApplicationSettings.SettingsFile, "<Settings><GPSFormat>DMS</GPSFormat><SelectedCOMPort>/dev/ttyUSB99</SelectedCOMPort></Settings>")
+        Dim strFormatSeen As String = Nothing
         Dim t As New Thread(Sub() Program.Main())
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
@@ -20,13 +20,13 @@ Public Class StartTests
         Next
         Dim f As Form = Application.OpenForms(0)
         f.Invoke(Sub()
-                     strPortSeen = CApplicationSettings.SelectedCOMPort
-                     CApplicationSettings.SelectedCOMPort = "/dev/ttyUSB8"
-                     f.Close()
+                     strFormatSeen = CApplicationSettings.GPSFormat
+                     CApplicationSettings.GPSFormat = "MINDEC"
+                     Application.Exit()
                  End Sub)
         Assert.True(t.Join(30000))
-        Assert.Equal("/dev/ttyUSB7", strPortSeen)
-        Assert.Contains("<SelectedCOMPort>/dev/ttyUSB8</SelectedCOMPort>", File.ReadAllText(CApplicationSettings.SettingsFile))
+        Assert.Equal("DMS", strFormatSeen)
+        Assert.Contains("<GPSFormat>MINDEC</GPSFormat>", File.ReadAllText(CApplicationSettings.SettingsFile))
     End Sub
 
 End Class
