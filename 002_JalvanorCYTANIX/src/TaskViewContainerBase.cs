@@ -157,28 +157,18 @@ public class TaskViewContainerBase : System.Windows.Forms.UserControl
 
 	protected void CopyScreenToClipboard()
 	{
-		// The whole screen goes to the clipboard first. It is then cropped to the selected view's
-		// screen rectangle, for example (100,50)-(890,560) gives a 790 x 510 bitmap. If no image
-		// arrives, the clipboard is left untouched.
-		System.Windows.Forms.SendKeys.SendWait("{PRTSC}");
-		if (System.Windows.Forms.Clipboard.ContainsImage())
-		{
-			System.Drawing.Image img = System.Windows.Forms.Clipboard.GetImage();
-			TaskViewBase MyTaskView = this.SelectedTaskView; 
-			System.Drawing.Point ptUpperLeft = MyTaskView.GetUpperLeftLocationPointToScreen();
-			System.Drawing.Point ptLowerRight = MyTaskView.GetLowerRightLocationPointToScreen();
-			int width = ptLowerRight.X - ptUpperLeft.X;
-			int height = ptLowerRight.Y - ptUpperLeft.Y;
-			System.Drawing.Bitmap bmpScreenSnap = new System.Drawing.Bitmap(width, height);
-			// The screen DPI is carried over, because PrintScreen_PrintPage converts pixels to
-			// page units with it.
-			bmpScreenSnap.SetResolution( img.HorizontalResolution, img.VerticalResolution );
-			System.Drawing.Rectangle r = new System.Drawing.Rectangle( ptUpperLeft.X, ptUpperLeft.Y, width, height );
-			System.Drawing.Graphics gr = System.Drawing.Graphics.FromImage(bmpScreenSnap);
-			gr.DrawImage(img, 0, 0, r, System.Drawing.GraphicsUnit.Pixel);
-			gr.Dispose();
-			System.Windows.Forms.Clipboard.SetDataObject( bmpScreenSnap, false );
-		}
+		// The selected view's area of the screen is copied into a bitmap of the view's size,
+		// which goes to the clipboard and is kept for printing.
+		TaskViewBase MyTaskView = this.SelectedTaskView; 
+		System.Drawing.Bitmap bmpScreenSnap = new System.Drawing.Bitmap(MyTaskView.Width, MyTaskView.Height);
+		// The screen DPI is carried over, because PrintScreen_PrintPage converts pixels to
+		// page units with it.
+		using (System.Drawing.Graphics gr = MyTaskView.CreateGraphics())
+			bmpScreenSnap.SetResolution(gr.DpiX, gr.DpiY);
+		using (System.Drawing.Graphics gr = System.Drawing.Graphics.FromImage(bmpScreenSnap))
+			gr.CopyFromScreen(MyTaskView.GetUpperLeftLocationPointToScreen(), System.Drawing.Point.Empty, bmpScreenSnap.Size);
+		m_ImgPrintScreen = bmpScreenSnap;
+		System.Windows.Forms.Clipboard.SetDataObject( bmpScreenSnap, false );
 	}
 	
 	protected void CopyScreenToPrinter()
@@ -204,27 +194,33 @@ public class TaskViewContainerBase : System.Windows.Forms.UserControl
 		// 59 - 17 = 42.
 		if (m_PDPrintScreen.PrinterSettings.LandscapeAngle == 90)
 		{
-			iLeft = 59 - (int)(ps.PaperSize.Height - ps.PrintableArea.Bottom);
-			iRight = 59 - (int)(ps.PrintableArea.Y);
-			iTop = 59 - (int)(ps.PrintableArea.X);
-			iBottom = 59 - (int)(ps.PaperSize.Width - ps.PrintableArea.Right);
+			iLeft = 59 - (int)(ps.PaperSize.Height - GetPrintableArea(ps).Bottom);
+			iRight = 59 - (int)(GetPrintableArea(ps).Y);
+			iTop = 59 - (int)(GetPrintableArea(ps).X);
+			iBottom = 59 - (int)(ps.PaperSize.Width - GetPrintableArea(ps).Right);
 		}
 		else
 		{
-			iLeft = 59 - (int)(ps.PrintableArea.Y);
-			iRight = 59 - (int)(ps.PaperSize.Height - ps.PrintableArea.Bottom);
-			iTop = 59 - (int)(ps.PaperSize.Width - ps.PrintableArea.Right);
-			iBottom = 59 - (int)(ps.PrintableArea.X);
+			iLeft = 59 - (int)(GetPrintableArea(ps).Y);
+			iRight = 59 - (int)(ps.PaperSize.Height - GetPrintableArea(ps).Bottom);
+			iTop = 59 - (int)(ps.PaperSize.Width - GetPrintableArea(ps).Right);
+			iBottom = 59 - (int)(GetPrintableArea(ps).X);
 		}
 		m_PDPrintScreen.PrinterSettings.DefaultPageSettings.Margins = new System.Drawing.Printing.Margins(iLeft, iRight, iTop, iBottom);
 		
-		// The image is read back from the clipboard, so the page gets the cropped view rather than
-		// the full screen.
+		// The page gets the view's image that CopyScreenToClipboard keeps.
 		CopyScreenToClipboard();
-		m_ImgPrintScreen = System.Windows.Forms.Clipboard.GetImage();
 		m_PDPrintScreen.Print();
 	}
 	
+	/// <summary>
+	/// The printable area of the page; the whole paper where the printer driver reports none (Mono).
+	/// </summary>
+	private static System.Drawing.RectangleF GetPrintableArea(System.Drawing.Printing.PageSettings ps)
+	{
+		return ps.PrintableArea.IsEmpty ? new System.Drawing.RectangleF(0, 0, ps.PaperSize.Width, ps.PaperSize.Height) : ps.PrintableArea;
+	}
+
 	private void PrintScreen_PrintPage(object sender, System.Drawing.Printing.PrintPageEventArgs e)
 	{
 		// Pixels are converted to hundredths of an inch, the page unit. 790 px at 96 dpi gives 790
@@ -238,13 +234,13 @@ public class TaskViewContainerBase : System.Windows.Forms.UserControl
 		float fWidth, fHeight;
 		if (e.PageSettings.Landscape)
 		{
-			fWidth = e.PageSettings.PrintableArea.Height - e.PageSettings.Margins.Left - e.PageSettings.Margins.Right;
-			fHeight = e.PageSettings.PrintableArea.Width - e.PageSettings.Margins.Top - e.PageSettings.Margins.Bottom;
+			fWidth = GetPrintableArea(e.PageSettings).Height - e.PageSettings.Margins.Left - e.PageSettings.Margins.Right;
+			fHeight = GetPrintableArea(e.PageSettings).Width - e.PageSettings.Margins.Top - e.PageSettings.Margins.Bottom;
 		}
 		else
 		{
-			fWidth = e.PageSettings.PrintableArea.Width - e.PageSettings.Margins.Left - e.PageSettings.Margins.Right;
-			fHeight = e.PageSettings.PrintableArea.Height - e.PageSettings.Margins.Top - e.PageSettings.Margins.Bottom;
+			fWidth = GetPrintableArea(e.PageSettings).Width - e.PageSettings.Margins.Left - e.PageSettings.Margins.Right;
+			fHeight = GetPrintableArea(e.PageSettings).Height - e.PageSettings.Margins.Top - e.PageSettings.Margins.Bottom;
 		}
 		
 		float fScaleWidth, fScaleHeigt;

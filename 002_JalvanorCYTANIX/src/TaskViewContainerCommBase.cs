@@ -171,8 +171,12 @@ public class TaskViewContainerCommBase : TaskViewContainerBase
 	}
 #endregion
 	
+	/// <summary>
+	/// Connects with the selected port, as the connect button does.
+	/// </summary>
 	protected void AutoConnect()
 	{
+		OnButtonItemConnectClick();
 	}
 	
 	/// <summary>

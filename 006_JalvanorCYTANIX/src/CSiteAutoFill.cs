@@ -1,5 +1,8 @@
 using System;
 using System.Data;
+using System.IO;
+using System.Xml.Linq;
+using Jalvanor.CYTANIX;
 
 namespace Jalvanor.Site
 {
@@ -16,6 +19,14 @@ namespace Jalvanor.Site
 
 		/// <summary>The sites: columns Site, Latitude and Longitude (degrees).</summary>
 		private static DataTable m_Sites = CreateSitesTable();
+		/// <summary>Write time of the site list file when it was read.</summary>
+		private static DateTime m_dtSitesFileRead;
+
+		/// <summary>
+		/// The site list in the settings folder: a root element holding
+		/// &lt;Site Name="..." Latitude="..." Longitude="..."/&gt; elements (degrees).
+		/// </summary>
+		public static string SitesFile = Path.Combine(Path.GetDirectoryName(CApplicationSettings.SettingsFile), "Sites.xml");
 
 		public static event SitesModifiedDelegate SitesModified;
 
@@ -33,10 +44,27 @@ namespace Jalvanor.Site
 		}
 
 		/// <summary>
+		/// Reads the site list file again if it changed since it was read; without a file there
+		/// are no sites.
+		/// </summary>
+		private static void LoadSites()
+		{
+			DateTime dtFile = File.GetLastWriteTimeUtc(SitesFile);
+			if (dtFile == m_dtSitesFileRead)
+				return;
+			m_dtSitesFileRead = dtFile;
+			m_Sites.Rows.Clear();
+			if (File.Exists(SitesFile))
+				foreach (XElement xe in XDocument.Load(SitesFile).Root.Elements("Site"))
+					m_Sites.Rows.Add((string)xe.Attribute("Name"), (double)xe.Attribute("Latitude"), (double)xe.Attribute("Longitude"));
+		}
+
+		/// <summary>
 		/// Returns the site nearest to the position if it lies within Radius metres, else null.
 		/// </summary>
 		public static DataRow GetNearestSite(double Latitude, double Longitude, double Radius)
 		{
+			LoadSites();
 			DataRow drNearest = null;
 			double rDistMin = Radius;
 			foreach (DataRow dr in m_Sites.Rows)

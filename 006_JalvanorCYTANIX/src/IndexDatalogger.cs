@@ -46,6 +46,7 @@ namespace Jalvanor.CYTANIX
 			m_Grid.MultiSelect = false;
 			m_Grid.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
 			m_Grid.BackgroundColor = System.Drawing.Color.White;
+			m_Grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells;
 			m_Grid.SelectionChanged += new EventHandler(Grid_SelectionChanged);
 			m_Grid.CellClick += new DataGridViewCellEventHandler(Grid_CellClick);
 			m_Grid.DataBindingComplete += new DataGridViewBindingCompleteEventHandler(Grid_DataBindingComplete);
@@ -105,7 +106,7 @@ namespace Jalvanor.CYTANIX
 			if (m_Grid.Rows.Count == 0)
 				return;
 			m_fMarking = true;
-			m_Grid.CurrentCell = m_Grid.Rows[0].Cells[m_Grid.Columns.Count - 1];
+			m_Grid.CurrentCell = m_Grid.Rows[0].Cells[0];
 			m_fMarking = false;
 			OnMarkedDatasetChanged();
 		}

@@ -624,11 +624,12 @@ namespace Jalvanor.CYTANIX
 				row["Info"] = "";
 				row["DateTime"] = DLInfoResp.StoringDateTime;
 				m_DataTableIndex.Rows.Add(row);
+				m_aeVoiceComments[m_nReadOutDLInfos - 1] = DLInfoResp.VoiceCommentAvailable == Constants.NBM.teNBM.COMMENT ? teVoiceComment.NOT_READ_OUT : teVoiceComment.NOT_AVAILABLE;
 			}
 			else
 			{
-				// A response that is neither corrupt nor parsed does not advance the counter, and
-				// no further request is sent from here.
+				// A response that is neither corrupt nor parsed ends the read-out and releases the queue.
+				CSharedObjects.CommManager.UnlockCmdQueue(m_nCmdQueueGroupID);
 				return;
 			}
 			// Read out remaining Infos
@@ -707,6 +708,7 @@ namespace Jalvanor.CYTANIX
 			}
 			else
 			{
+				CSharedObjects.CommManager.UnlockCmdQueue(m_nCmdQueueGroupID);
 				return;
 			}
 			// Read out remaining Infos
@@ -817,14 +819,6 @@ namespace Jalvanor.CYTANIX
 		private void HandleGetDLDataMarked(CResponse Resp)
 		{
 			CDLDatasetRespRM2 DLDataResp = (CDLDatasetRespRM2)Resp;
-			
-            if (DLDataResp.Dataset == null)
-            {
-                return;
-            }
-
-
-			HistoryTimeScaleLocal = ((CDatasetHeaderHST_RM2)DLDataResp.Dataset.DatasetHeader).HistoryTimeScale;
 			m_ViewOptionsControl.Enabled = true;
 			m_Index.Enabled = true;
 			CSharedObjects.OnCommSequenceEnded();
@@ -844,6 +838,7 @@ namespace Jalvanor.CYTANIX
 			}
 			else //Datset successfully read od 
 			{
+				HistoryTimeScaleLocal = ((CDatasetHeaderHST_RM2)DLDataResp.Dataset.DatasetHeader).HistoryTimeScale;
 				// Forces the dataset's index to its 0-based slot. The change handlers use this
 				// index to address rows and arrays.
 				CDataset ds = CDataset.OverwriteIndex(DLDataResp.Dataset, m_nSaveIndex);

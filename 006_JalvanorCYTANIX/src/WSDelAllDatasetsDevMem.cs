@@ -80,6 +80,13 @@ namespace Jalvanor.CYTANIX
       this.WizardOwner.ChangeState(null);
     }
 
+    public override bool OnWizardClosing()
+    {
+      // Closing the window answers as Cancel does.
+      this.WizardOwner.ReturnValues = new object[] { WSDelAllDatasetsDevMem.RadioButtonDelAllCancelChecked };
+      return true;
+    }
+
     private void radioButtonWSDelAll_Click(object sender, EventArgs e)
     {
       this.ButtonNextEnabled = true;
