@@ -11,6 +11,7 @@ Public Module Program
         CApplicationSettings.Load()
         CSharedObjects.IsWordAvailable = CanCreate("Word.Application")
         CSharedObjects.IsExcelAvailable = CanCreate("Excel.Application")
+        CTVCDataBaseLoggerHelper.WordExport = AddressOf CWord.OpenDatasetsInWord
         Application.Run(New MainForm(Environment.GetCommandLineArgs().Skip(1).ToArray()))
         CApplicationSettings.Save()
     End Sub
