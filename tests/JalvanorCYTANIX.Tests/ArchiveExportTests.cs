@@ -17,6 +17,7 @@ namespace Jalvanor.CYTANIX.Tests
 	public class ArchiveExportTests : IDisposable
 	{
 		private readonly string m_strDir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+		private readonly CultureInfo m_Culture = CultureInfo.CurrentCulture;
 
 		public ArchiveExportTests()
 		{
@@ -30,6 +31,7 @@ namespace Jalvanor.CYTANIX.Tests
 		public void Dispose()
 		{
 			Directory.Delete(m_strDir, true);
+			CultureInfo.CurrentCulture = m_Culture;
 		}
 
 		/// <summary>RM2 history of Count 30 s records (E max 15 V/m) from the meter with the given serial number.</summary>
