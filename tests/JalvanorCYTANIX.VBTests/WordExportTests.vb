@@ -5,6 +5,9 @@ Imports Jalvanor.CYTANIX
 Imports Jalvanor.Datasets.NBM
 Imports Xunit
 
+' Windows Forms under Mono takes one message loop at a time: the tests (the start, the export's progress box) run one by one.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Open in Word through the Word stand-in: the document file it writes when Word is made visible.
 ''' </summary>
