@@ -107,7 +107,7 @@ namespace Jalvanor.CYTANIX
 
 
             // Dispatches on the fine type, while the landscape decision uses the coarse
-            // DatasetType. The RM2 history (HRM) has the HST layout.
+            // DatasetType. The RM2 history (fine types NO, R1, R2, HRM) has the HST layout.
             switch (Dataset.DatasetHeader.DatasetFineType)
             {
                 case teNBM.N1: 
@@ -119,7 +119,11 @@ namespace Jalvanor.CYTANIX
                 case teNBM.MON:
                     result = PrintReportDatasetMON(Dataset, e, ref y);
                     break;
+                case teNBM.NO: case teNBM.R1: case teNBM.R2:
                 case teNBM.HRM: 
+                case teNBM.NO:
+                case teNBM.R1:
+                case teNBM.R2:
                     result = PrintReportDatasetHST(Dataset, e, ref y);
                     break;
                 case teNBM.S1:

@@ -30,11 +30,11 @@ namespace Jalvanor.CYTANIX.Tests
 		}
 
 		/// <summary>
-		/// RM2 history of Rows slots of 30 s from the device with serial number Serial.
+		/// RM2 history of Rows slots of 30 s of the fine type from the device with serial number Serial.
 		/// </summary>
-		static CDataset Rm2History(string Serial, int Rows)
+		static CDataset Rm2History(string Serial, int Rows, teNBM FineType = teNBM.HRM)
 		{
-			CDatasetHeaderHST_RM2 dsh = new CDatasetHeaderHST_RM2 { DatasetFineType = teNBM.HRM, DeviceType = EnumDeviceTypes.XT, HistoryTimeScale = 60, SampleRate = 1,
+			CDatasetHeaderHST_RM2 dsh = new CDatasetHeaderHST_RM2 { DatasetFineType = FineType, DeviceType = EnumDeviceTypes.XT, HistoryTimeScale = 60, SampleRate = 1,
 				TimeProgressCurrentSegment = 1, Unit = teNBM.Nbm_V2_m2, FirstDisplayUnit = teNBM.Nbm_V2_m2, ProbeEmaxA = 20, DeviceProductName = "RADMAN2", DeviceSerialNumber = Serial };
 			List<CSubDataset> subs = new List<CSubDataset>();
 			for (int i = 0; i < Rows; i++)
@@ -60,14 +60,17 @@ namespace Jalvanor.CYTANIX.Tests
 			return Controller;
 		}
 
-		static bool HasInk(Image Page)
+		/// <summary>
+		/// Lowest row of the page (in 1/100 inch) that has ink, -1 for a blank page.
+		/// </summary>
+		static int LowestInk(Image Page)
 		{
 			Bitmap bmp = (Bitmap)Page;
-			for (int x = 0; x < bmp.Width; x += 2)
-				for (int y = 0; y < bmp.Height; y += 2)
+			for (int y = bmp.Height - 1; y >= 0; y--)
+				for (int x = 0; x < bmp.Width; x += 2)
 					if (bmp.GetPixel(x, y).R < 128)
-						return true;
-			return false;
+						return y;
+			return -1;
 		}
 
 		[Fact]
@@ -79,7 +82,19 @@ namespace Jalvanor.CYTANIX.Tests
 			Assert.Equal(new[] { 1, 2 }, pages.DatasetsTaken.GetRange(0, 2));
 			Assert.All(pages.DatasetsTaken.GetRange(1, pages.DatasetsTaken.Count - 1), taken => Assert.Equal(2, taken));
 			Assert.All(pages.Pages, p => Assert.True(p.Landscape));
-			Assert.All(pages.GetPreviewPageInfo(), p => Assert.True(HasInk(p.Image)));
+			Assert.All(pages.GetPreviewPageInfo(), p => Assert.True(LowestInk(p.Image) > 0));
+		}
+
+		[Theory]
+		[InlineData(teNBM.NO)]
+		[InlineData(teNBM.R1)]
+		[InlineData(teNBM.R2)]
+		[InlineData(teNBM.HRM)]
+		public void TheRm2HistoryTableIsPrintedForEachFineTypeOfItsHeader(teNBM FineType)
+		{
+			PreviewPageInfo page = Assert.Single(PrintReport(Rm2History("A-0001", 5, FineType)).GetPreviewPageInfo());
+			// The page header ends about 1.6 inch down; the table's rows go below 2.5 inch.
+			Assert.True(LowestInk(page.Image) > 250);
 		}
 
 		[Fact]
@@ -89,7 +104,7 @@ namespace Jalvanor.CYTANIX.Tests
 			try
 			{
 				PreviewPageInfo[] pages = PrintReport(Rm2History("A-0001", 3), Rm2History("B-0002", 60)).GetPreviewPageInfo();
-				Assert.False(HasInk(Assert.Single(pages).Image));
+				Assert.Equal(-1, LowestInk(Assert.Single(pages).Image));
 			}
 			finally
 			{
