@@ -117,7 +117,8 @@ namespace Jalvanor.CYTANIX
 			CDatasetHeaderHST_RM2 dsh = new CDatasetHeaderHST_RM2 { DatasetFineType = teNBM.HRM, StoringDateTime = DateTime.Now, SampleRate = m_nSampleRate,
 				AvgTime = m_nAvgTime, HistoryTimeScale = m_nHistoryTimeScale, DeviceType = CSharedObjects.ConnectedDeviceType, StandardName = probeData.StandardName,
 				DeviceProductName = CSharedObjects.ConnectedDeviceProductName, DeviceSerialNumber = CSharedObjects.ConnectedDeviceSerialNumber,
-				PartNumber = CSharedObjects.ConnectedDevicePartNumber, ProbeProductName = CSharedObjects.ConnectedProbeProductName, ProbeSerialNumber = probeData.SerialNumber };
+				PartNumber = CSharedObjects.ConnectedDevicePartNumber, ProbeProductName = CSharedObjects.ConnectedProbeProductName, ProbeSerialNumber = probeData.SerialNumber,
+				Unit = teNBM.Nbm_V2_m2, FirstDisplayUnit = teNBM.Nbm_V2_m2, ProbeEmaxA = probeData.ProbePartA.Emax };
 			m_Dataset = new CDataset(dsh, new List<CSubDataset>());
 			CValuesChartHelpers.ResetTempValues(dsh);
 			CValuesChartHelpers.AssignDatasetZoom100Percent(m_Dataset, true);
