@@ -421,8 +421,11 @@ namespace Jalvanor.CYTANIX
 				case teNBM.XYZ:
 					DisplayDatasetXYZ();
 					break;
-				// The RM2 history is read through the HST_RM2 header type.
+				// The RM2 history (fine types HRM, NO, R1, R2) is read through the HST_RM2 header type.
 				case teNBM.HRM:
+				case teNBM.NO:
+				case teNBM.R1:
+				case teNBM.R2:
 					DisplayDatasetHST();
 					break;
 				case teNBM.N1:
@@ -1503,7 +1506,7 @@ namespace Jalvanor.CYTANIX
 			if (nWidth > 0)
 				dgvColumnEmpty.Width = nWidth;
 			else
-				dgvColumnEmpty.Width = 0;
+				dgvColumnEmpty.Width = dgvColumnEmpty.MinimumWidth;
 		}
 
 		//--------------------
