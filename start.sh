@@ -4,6 +4,7 @@
 # Build first with ./test.sh.
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+stubs/Printer/start-printer.sh
 device=${1:-RM2}; [ $# -gt 0 ] && shift
 if [ "$device" != none ]; then
   stubs/Meter/start-meter.sh "$device" 0 < /dev/null > /tmp/cytanix-meter.log 2>&1 &
