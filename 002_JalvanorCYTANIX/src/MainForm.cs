@@ -27,6 +27,10 @@ namespace Jalvanor.CYTANIX
 		/// </summary>
 		protected FlowLayoutPanel m_PanelTasks = new FlowLayoutPanel { Dock = DockStyle.Top, AutoSize = true };
 		/// <summary>
+		/// "Copy device display" in the task bar: the screenshot wizard, enabled while an NBM-520/510 or NBM-550 is connected.
+		/// </summary>
+		protected Button m_ButtonBmpDownload = new Button { Name = "buttonItemBmpDownload", AutoSize = true, Enabled = false };
+		/// <summary>
 		/// Bar showing the active task's toolbar groups.
 		/// </summary>
 		protected Bar m_BarToolBar = new Bar { Dock = DockStyle.Top, AutoSize = true };
@@ -96,6 +100,9 @@ namespace Jalvanor.CYTANIX
 				buttonTask.Click += (s, e) => ActivateTask(taskToActivate);
 				m_PanelTasks.Controls.Add(buttonTask);
 			}
+			m_ButtonBmpDownload.Text = CDictionary.GetDictionaryEntry(m_ButtonBmpDownload.Name);
+			m_ButtonBmpDownload.Click += (s, e) => Wizard.ShowWizard(CDictionary.GetDictionaryEntry("WizardBmpDownloadCaption"), new WSBmpDownloadGetBmp());
+			m_PanelTasks.Controls.Add(m_ButtonBmpDownload);
 			RegisterToEvents();
 		}
 
@@ -206,6 +213,9 @@ namespace Jalvanor.CYTANIX
 
 			CCommunicationManager cm = CSharedObjects.CommManager;
 			cm.Connected += CommManager_Connected;
+			cm.Disconnected += (s, e) => m_ButtonBmpDownload.Enabled = false;
+			CSharedObjects.MainFormInitialCmdsFinished += e => m_ButtonBmpDownload.Enabled =
+				CSharedObjects.ConnectedDeviceIs520 || CSharedObjects.ConnectedDeviceIs510 || CSharedObjects.ConnectedDeviceIs550;
 			cm.PortInUse += (s, e) => ShowCommError("CommPortInUse");
 			cm.PortError += (s, e) => ShowCommError("CommPortError");
 			cm.ReadTimeout += (s, e) => ShowCommError("CommReadTimeout");

@@ -234,7 +234,8 @@ namespace Jalvanor.CYTANIX
       //close button enabled -> not during waiting for a response
       if( this.ButtonCancelEnabled)
         this.ButtonCancelPerformClick();
-      return true;
+      // The window stays open; HandleSetRemoteON closes it once remote is on again.
+      return false;
     }
     protected override void OnCancelClicked()
     {

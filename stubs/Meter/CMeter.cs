@@ -270,13 +270,20 @@ namespace Jalvanor.Stubs.Meter
             using (Bitmap bmp = new Bitmap(nWidth, nHeight))
             using (Graphics g = Graphics.FromImage(bmp))
             using (Font font = new Font(FontFamily.GenericSansSerif, nHeight / 8f, GraphicsUnit.Pixel))
-            using (Font fontValue = new Font(FontFamily.GenericSansSerif, nHeight / 5f, FontStyle.Bold, GraphicsUnit.Pixel))
+            using (Font fontValue = new Font(FontFamily.GenericSansSerif, Math.Min(nHeight / 5f, nWidth / 11f), FontStyle.Bold, GraphicsUnit.Pixel))
             using (BinaryWriter w = new BinaryWriter(new MemoryStream(abBmp)))
             {
                 g.Clear(Color.White);
+                g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.SingleBitPerPixelGridFit;
                 g.DrawRectangle(Pens.Black, 0, 0, nWidth - 1, nHeight - 1);
                 g.DrawString(m_strDevice + (m_fRemote ? "  REMOTE" : ""), font, Brushes.Black, 2, 2);
-                g.DrawString(FieldStrength().ToString("0.00", m_Inv) + " V/m", fontValue, Brushes.Black, 2, nHeight / 3);
+                // The field in the unit of the setup: A/m = (V/m)/377, W/m^2 = (V/m)^2/377, 1 mW/cm^2 = 10 W/m^2.
+                string strUnit;
+                double rdE = FieldStrength();
+                if (!m_dictSetup.TryGetValue("RESULT_UNIT", out strUnit))
+                    strUnit = "V/m";
+                double rdValue = strUnit == "V/m" ? rdE : strUnit == "A/m" ? rdE / 377 : rdE * rdE / 377 / (strUnit == "W/m^2" ? 1 : 10);
+                g.DrawString(rdValue.ToString(rdValue < 0.1 ? "0.0000" : "0.00", m_Inv) + " " + strUnit, fontValue, Brushes.Black, 2, nHeight / 3);
                 g.DrawString(DateTime.Now.ToString("HH:mm:ss", m_Inv), font, Brushes.Black, 2, nHeight * 3 / 4);
                 w.Write(new[] { (byte)'B', (byte)'M' });
                 foreach (int n in new[] { abBmp.Length, 0, 62, 40, nWidth, nHeight, 0x10001, 0, nStride * nHeight, 2835, 2835, 2, 0, 0, 0xFFFFFF })
