@@ -121,9 +121,6 @@ namespace Jalvanor.CYTANIX
                     break;
                 case teNBM.NO: case teNBM.R1: case teNBM.R2:
                 case teNBM.HRM: 
-                case teNBM.NO:
-                case teNBM.R1:
-                case teNBM.R2:
                     result = PrintReportDatasetHST(Dataset, e, ref y);
                     break;
                 case teNBM.S1:
