@@ -39,6 +39,8 @@ namespace Jalvanor.DeviceCommunication.NBM
 
             DSHeader.DatasetFineType = eDSType;
             DSHeader.StandardName = CResponseHelper.GetUnmodifyedString(astrValues[idx++]);
+            // The records are field strengths in V/m (E) and A/m (H).
+            DSHeader.Unit = DSHeader.FirstDisplayUnit = teNBM.Nbm_V2_m2;
             DSHeader.AutoZeroInterval = "";
 
             int avgTime = Convert.ToInt32(astrValues[idx++]);
