@@ -50,6 +50,8 @@ namespace Jalvanor.CYTANIX
 			m_Grid.SelectionChanged += new EventHandler(Grid_SelectionChanged);
 			m_Grid.CellClick += new DataGridViewCellEventHandler(Grid_CellClick);
 			m_Grid.DataBindingComplete += new DataGridViewBindingCompleteEventHandler(Grid_DataBindingComplete);
+			// An emptied index has no marked row any more.
+			m_Grid.RowsRemoved += delegate { if (m_Grid.Rows.Count == 0) OnMarkedDatasetChanged(); };
 			m_labelHeader.Dock = DockStyle.Top;
 			m_labelHeader.Height = 75;
 			m_buttonPlay.Dock = DockStyle.Left;
