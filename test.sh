@@ -8,4 +8,4 @@ RUNNER=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')/xunit.run
 export MONO_IOMAP=all
 xvfb-run -a -s "-screen 0 1400x900x24" env LD_PRELOAD="$PWD/stubs/Meter/bin/libptyshim.so" mono "$RUNNER" \
   tests/JalvanorCYTANIX.Tests/bin/Debug/net48/JalvanorCYTANIX.Tests.dll \
-  tests/JalvanorCYTANIX.VBTests/bin/Debug/net48/JalvanorCYTANIX.VBTests.dll -noshadow "$@"
+  tests/JalvanorCYTANIX.VBTests/bin/Debug/net48/JalvanorCYTANIX.VBTests.dll -noshadow -parallel none "$@"

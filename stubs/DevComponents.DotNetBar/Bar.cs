@@ -213,6 +213,8 @@ namespace DevComponents.DotNetBar
 		public ColorScheme ColorScheme { get; } = new ColorScheme();
 		/// <summary>Colour table of the button.</summary>
 		public eButtonColor ColorTable { get; set; }
+		/// <summary>Raises Click, also while the button is disabled.</summary>
+		public new void PerformClick() { OnClick(EventArgs.Empty); }
 	}
 
 	#endregion

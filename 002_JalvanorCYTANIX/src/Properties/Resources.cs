@@ -18,7 +18,7 @@ namespace Jalvanor.Properties
 		internal static readonly Image JalvanorLogo = new Bitmap(154, 65), CSV_Export = new Bitmap(32, 32), Word_32 = new Bitmap(32, 32),
 			Open_with_Excel = new Bitmap(32, 32), Save = new Bitmap(32, 32), Delete_321 = new Bitmap(32, 32), Screen2Clip = new Bitmap(32, 32),
 			Screen2Printer = new Bitmap(32, 32), Report_Wizard = new Bitmap(32, 32), PrintPreview = new Bitmap(32, 32),
-			EmptyDownloadImage = new Bitmap(127, 80), EmptyDownloadImage520 = new Bitmap(127, 80);
+			EmptyDownloadImage = new Bitmap(320, 256), EmptyDownloadImage520 = new Bitmap(128, 64);
 
 		#endregion
 
