@@ -12,7 +12,7 @@ namespace Jalvanor.CYTANIX.Tests
 {
 	/// <summary>
 	/// The Configuration task's setups view: read, send, save and open of RM2, NBM-520 and NBM-550 setups.
-	/// Replies are handled on the test thread, and message boxes are closed as they open.
+	/// Replies are handled on the test thread, and its message boxes are closed as they open.
 	/// </summary>
 	public class ConfigurationTests : IDisposable
 	{
@@ -39,7 +39,7 @@ namespace Jalvanor.CYTANIX.Tests
 			m_Form.Show();
 			m_BoxCloser.Tick += (s, e) =>
 			{
-				foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToArray())
+				foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm" && !f.InvokeRequired).ToArray())
 				{
 					m_nBoxes++;
 					f.Close();
