@@ -53,7 +53,8 @@ namespace Jalvanor.CYTANIX.Tests
 					foreach (Wizard wizard in Application.OpenForms.OfType<Wizard>().ToArray())
 					{
 						Image image = All(wizard).OfType<PictureBox>().Single().Image;
-						if (shown.IsEmpty && image != null && (image.Size == new Size(nWidth, nHeight) || DateTime.Now > dtEnd))
+						if (shown.IsEmpty && image != null && image.RawFormat.Guid == System.Drawing.Imaging.ImageFormat.Bmp.Guid
+							&& (image.Size == new Size(nWidth, nHeight) || DateTime.Now > dtEnd))
 						{
 							shown = image.Size;
 							wizard.Close();
