@@ -260,7 +260,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                     {
                         if (strResp == null)
                             Raise(failure);
-                        Raise(() => Disconnected?.Invoke(this, new DisconnectedEventArgs()));
+                        Raise(() => Disconnected?.Invoke(this, new DisconnectedEventArgs { DeviceLeftRemote = strResp != null }));
                     }
                     return;
                 }

@@ -44,7 +44,11 @@ namespace Jalvanor.DeviceCommunication.NBM
     /// Event data of the manager's events; no handler reads more than EventArgs carries.
     /// </summary>
     public class ConnectedEventArgs : EventArgs { }
-    public class DisconnectedEventArgs : EventArgs { }
+    public class DisconnectedEventArgs : EventArgs
+    {
+        /// <summary>True when the device answered 412: it left remote mode.</summary>
+        public bool DeviceLeftRemote;
+    }
     public class CommandSentEventArgs : EventArgs { }
     public class BlockSentEventArgs : EventArgs { }
     public class FirmwareUpdaterDetectedEventArgs : EventArgs { }

@@ -221,6 +221,7 @@ namespace Jalvanor.CYTANIX
 			cm.ReadTimeout += (s, e) => ShowCommError("CommReadTimeout");
 			cm.ReadParseError += (s, e) => ShowCommError("CommParseError");
 			cm.NoDeviceFound += (s, e) => ShowCommError("NoDeviceFound");
+			cm.Disconnected += (s, e) => { if (e.DeviceLeftRemote) ShowCommError("CommBattery412"); };
 		}
 
 		/// <summary>

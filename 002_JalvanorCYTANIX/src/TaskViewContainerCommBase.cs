@@ -111,6 +111,10 @@ public class TaskViewContainerCommBase : TaskViewContainerBase
 		// chosen.
 		if( comboBoxItemCOMPorts.SelectedItem == null )
 			comboBoxItemCOMPorts.SelectedItem = CSharedObjects.AutoScanString;
+
+		// A connection made before this page loaded shows as connected here too.
+		if (CSharedObjects.CommManager.IsConnected)
+			CommManager_Connected(CSharedObjects.CommManager, null);
 	}
 	
 #region INSTRUMENT-EVENTS

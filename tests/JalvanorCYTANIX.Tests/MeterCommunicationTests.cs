@@ -87,12 +87,14 @@ namespace Jalvanor.CYTANIX.Tests
         {
             using (CMeterRun run = new CMeterRun())
             {
-                bool fHandled = false;
+                bool fHandled = false, fLeftRemote = false;
+                run.Manager.Disconnected += (s, e) => fLeftRemote = e.DeviceLeftRemote;
                 run.Meter.StandardInput.WriteLine("local");
                 run.Meter.StandardInput.Flush();
                 Thread.Sleep(300);
                 Assert.True(run.Manager.EnqueueCmd(0, new CGetDLNumberCmd { ResponseHandler = r => fHandled = true }));
                 Assert.True(run.Disconnected.WaitOne(10000));
+                Assert.True(SpinWait.SpinUntil(() => fLeftRemote, 2000));
                 Assert.False(fHandled);
                 // Auto Scan starts at the last successful port and puts the meter back into remote mode.
                 Assert.True(run.Connect(run.Port, true));
