@@ -127,8 +127,7 @@ namespace Jalvanor.CYTANIX
 		public static void OpenDatasetsInExcel(GetNextDatasetForExportDelegate GetNextDataset)
 		{
 			// Visual Basic's CreateObject finds the application by its ProgID (also under Mono).
-			Type tInteraction = Type.GetType("Microsoft.VisualBasic.Interaction, Microsoft.VisualBasic, Version=10.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a");
-			dynamic objApp = tInteraction.GetMethod("CreateObject").Invoke(null, new object[] { "Excel.Application", "" });
+			dynamic objApp = Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application");
 			dynamic objWorkbook = objApp.Workbooks.Add();
 			int nSheets = 0;
 			for (CDataset ds = GetNextDataset(true); ds != null; ds = GetNextDataset(false))
