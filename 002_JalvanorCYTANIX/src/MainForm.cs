@@ -167,19 +167,22 @@ namespace Jalvanor.CYTANIX
 		}
 
 		/// <summary>
-		/// Activates the first task, then passes the start arguments to the tasks; the task that takes one becomes active.
+		/// Passes each start argument to the tasks, last to first, each activated in turn until one takes it; the first
+		/// task (which connects when it becomes active) is tried last, so a connection does not overwrite what an
+		/// argument opened. Without arguments the first task becomes active.
 		/// </summary>
 		protected override void OnShown(EventArgs e)
 		{
 			base.OnShown(e);
-			ActivateTask(m_aTasks[0]);
 			foreach (string strArg in m_astrStartArgs)
-				foreach (TaskViewContainerBase task in m_aTasks)
+				for (int i = m_aTasks.Length - 1; i >= 0; i--)
 				{
-					ActivateTask(task);
-					if (task.ProcessStartArg(strArg))
+					ActivateTask(m_aTasks[i]);
+					if (m_aTasks[i].ProcessStartArg(strArg))
 						break;
 				}
+			if (m_ActiveTask == null)
+				ActivateTask(m_aTasks[0]);
 		}
 
 		/// <summary>
