@@ -216,7 +216,6 @@ namespace Jalvanor.CYTANIX
 
 			CCommunicationManager cm = CSharedObjects.CommManager;
 			cm.Connected += CommManager_Connected;
-			cm.Disconnected += (s, e) => m_ButtonBmpDownload.Enabled = false;
 			CSharedObjects.MainFormInitialCmdsFinished += e => m_ButtonBmpDownload.Enabled =
 				CSharedObjects.ConnectedDeviceIs520 || CSharedObjects.ConnectedDeviceIs510 || CSharedObjects.ConnectedDeviceIs550;
 			cm.PortInUse += (s, e) => ShowCommError("CommPortInUse");
@@ -224,7 +223,12 @@ namespace Jalvanor.CYTANIX
 			cm.ReadTimeout += (s, e) => ShowCommError("CommReadTimeout");
 			cm.ReadParseError += (s, e) => ShowCommError("CommParseError");
 			cm.NoDeviceFound += (s, e) => ShowCommError("NoDeviceFound");
-			cm.Disconnected += (s, e) => { if (e.DeviceLeftRemote) ShowCommError("CommBattery412"); };
+			cm.Disconnected += (s, e) =>
+			{
+				m_ButtonBmpDownload.Enabled = false;
+				if (e.DeviceLeftRemote)
+					ShowCommError("CommBattery412");
+			};
 		}
 
 		/// <summary>
