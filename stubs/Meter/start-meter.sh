@@ -18,6 +18,7 @@ socat pty,raw,echo=0,link=$port pty,raw,echo=0,link=$far &
 socat_pid=$!
 trap 'kill $meter_pid $socat_pid 2>/dev/null' EXIT INT TERM
 while [ ! -e $far ] || [ ! -e $port ]; do sleep 0.1; done
-mono "$dir/bin/Meter.exe" "$device" $far "$data" <&0 &
+exec 3<&0
+mono "$dir/bin/Meter.exe" "$device" $far "$data" <&3 3<&- &
 meter_pid=$!
 wait $meter_pid
