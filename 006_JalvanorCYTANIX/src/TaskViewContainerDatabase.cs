@@ -120,13 +120,22 @@ namespace Jalvanor.CYTANIX
 	{
 		private DataGridView m_Grid = new DataGridView { Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false, RowHeadersVisible = false,
 			MultiSelect = false, SelectionMode = DataGridViewSelectionMode.FullRowSelect, BackgroundColor = System.Drawing.Color.White };
+		/// <summary>Marked dataset last handed on: the grid reports one click on a new row more than once.</summary>
+		private int m_nMarkedDatasetIndex = -1;
 
 		public event MarkedDatasetChangedDelegate MarkedDatasetChanged;
 		public event ColumnSelectedClickedDelegate ColumnSelectedClicked;
 
 		public IndexDatabase()
 		{
-			m_Grid.SelectionChanged += (s, e) => { if (MarkedDatasetChanged != null) MarkedDatasetChanged(this, new IndexEventArgs(MarkedDatasetIndex)); };
+			m_Grid.SelectionChanged += (s, e) =>
+			{
+				if (MarkedDatasetIndex == m_nMarkedDatasetIndex)
+					return;
+				m_nMarkedDatasetIndex = MarkedDatasetIndex;
+				if (MarkedDatasetChanged != null)
+					MarkedDatasetChanged(this, new IndexEventArgs(m_nMarkedDatasetIndex));
+			};
 			m_Grid.CellClick += (s, e) =>
 			{
 				if (e.RowIndex >= 0 && e.ColumnIndex >= 0 && m_Grid.Columns[e.ColumnIndex].Name == "Selected" && ColumnSelectedClicked != null)

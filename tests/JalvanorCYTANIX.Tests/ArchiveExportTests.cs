@@ -35,7 +35,7 @@ namespace Jalvanor.CYTANIX.Tests
 		}
 
 		/// <summary>RM2 history of Count 30 s records (E max 15 V/m) from the meter with the given serial number.</summary>
-		static CDataset Rm2History(string Serial, int Count)
+		internal static CDataset Rm2History(string Serial, int Count)
 		{
 			CDatasetHeaderHST_RM2 dsh = new CDatasetHeaderHST_RM2 { DeviceProductName = "RADMAN2", PartNumber = "2280/01", DeviceSerialNumber = Serial,
 				ProbeProductName = "RM2", ProbeSerialNumber = "P-1", StandardName = "ICNIRP, 1998", AutoZeroInterval = "", DeviceType = EnumDeviceTypes.XT,
