@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -36,8 +35,8 @@ namespace Jalvanor.CYTANIX.Tests
 			m_Form.Show();
 			m_Task.BecomeActive();
 			Pump();
-			m_Index = All(m_Task.DockWindowIndexContent).OfType<DataGridView>().Single();
-			m_Values = All(m_Task).OfType<DataGridView>().First(g => g.Name == "dataGridView1");
+			m_Index = DeviceMemoryTests.All(m_Task.DockWindowIndexContent).OfType<DataGridView>().Single();
+			m_Values = DeviceMemoryTests.All(m_Task).OfType<DataGridView>().First(g => g.Name == "dataGridView1");
 			((IndexDatabase)m_Task.DockWindowIndexContent).MarkedDatasetChanged += (s, e) => m_nMarks++;
 		}
 
@@ -55,11 +54,6 @@ namespace Jalvanor.CYTANIX.Tests
 				Application.DoEvents();
 				Thread.Sleep(10);
 			}
-		}
-
-		private static IEnumerable<Control> All(Control Parent)
-		{
-			return Parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(All(c)));
 		}
 
 		/// <summary>A mouse click on the row's Index cell, as the user clicks it.</summary>

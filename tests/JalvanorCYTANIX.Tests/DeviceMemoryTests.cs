@@ -62,7 +62,7 @@ namespace Jalvanor.CYTANIX.Tests
 			Assert.True(Done());
 		}
 
-		private static IEnumerable<Control> All(Control Parent)
+		internal static IEnumerable<Control> All(Control Parent)
 		{
 			return Parent.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(All(c)));
 		}
