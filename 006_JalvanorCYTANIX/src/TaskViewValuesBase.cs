@@ -684,9 +684,9 @@ namespace Jalvanor.CYTANIX
 				nHeight += AutoRowHeightHelper(0, dataGridView1) * dataGridView1.Rows.Count;
 
 			SetDGV1ToMaxPossibleHeight(nHeight);
-			// After the table height is set, only the rows currently shown are fitted to their
-			// content.
-			dataGridView1.AutoResizeRows(DataGridViewAutoSizeRowsMode.DisplayedCells);
+			// After the table height is set, every row is fitted to its content, so each takes the
+			// first row's height that the table was fitted to.
+			dataGridView1.AutoResizeRows(DataGridViewAutoSizeRowsMode.AllCells);
 		}
 
 		//--------------------

@@ -67,7 +67,7 @@ namespace Jalvanor.CYTANIX.Tests
 			Pump();
 		}
 
-		/// <summary>Each click on another row hands its mark on once and the Values table shows that dataset's records;
+		/// <summary>Each click on another row hands its mark on once and the Values table shows all that dataset's records in full;
 		/// a delete refills the index and clears the view, and the next click shows the dataset again.</summary>
 		[Fact]
 		public void MarkingARowShowsItsDatasetOnceAndADeleteClearsTheView()
@@ -78,6 +78,7 @@ namespace Jalvanor.CYTANIX.Tests
 				Assert.Equal(1, m_nMarks);
 				Assert.True(m_Values.Visible);
 				Assert.Equal(aRowRecords[1], m_Values.Rows.Count);
+				Assert.Equal(aRowRecords[1], m_Values.DisplayedRowCount(false));
 			}
 			CSharedObjects.DatasetArchive.DeleteDatasets(new[] { CSharedObjects.DatasetArchive.Datasets[1] });
 			CSharedObjects.DatasetArchive.OnDatasetArchiveModified();
