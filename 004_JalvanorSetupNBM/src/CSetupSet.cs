@@ -124,9 +124,10 @@ namespace Jalvanor.Setup.NBM
          }
          catch( Exception E )
          {
-            // Failures are only traced, and the caller is not told whether the file was written.
+            // Failures are traced and handed on, so the caller knows the file was not written.
             Trace.WriteLine( "0074\t" + E.GetType().ToString() );
             Trace.Flush( );
+            throw;
          }
       }
 

@@ -9,8 +9,8 @@ namespace Jalvanor.Datasets.NBM
 	public class CDatasetHeaderLFS : CDatasetHeader
 	{
 		/// <summary>
-		/// Copies the base header and the EHP part, then the LFS fields. The frequency resolution
-		/// and FrequResolution are not among the copied fields.
+		/// Copies the base header and the EHP part, then the LFS fields, the frequency resolution
+		/// among them.
 		/// </summary>
 		public static void CopyDatasetHeader(CDatasetHeaderLFS Source, CDatasetHeaderLFS Destination)
 		{
@@ -24,6 +24,7 @@ namespace Jalvanor.Datasets.NBM
 			Destination.m_rRssMax = Source.m_rRssMax;
 			Destination.m_rPeakFreq = Source.m_rPeakFreq;
 			Destination.m_nFirstValidBinOfSpectrum = Source.m_nFirstValidBinOfSpectrum;
+			Destination.m_dFreqResolution = Source.m_dFreqResolution;
 		}
 
 		// Constructor

@@ -9,7 +9,7 @@ namespace Jalvanor.Datasets.NBM
 	public class CDatasetHeaderLFST : CDatasetHeader
 	{
 		/// <summary>
-		/// Same copy steps as the LFS header. The frequency resolution is not copied.
+		/// Same copy steps as the LFS header, the frequency resolution among them.
 		/// </summary>
 		public static void CopyDatasetHeader(CDatasetHeaderLFST Source, CDatasetHeaderLFST Destination)
 		{
@@ -23,6 +23,7 @@ namespace Jalvanor.Datasets.NBM
 			Destination.m_rRssMax = Source.m_rRssMax;
 			Destination.m_rPeakFreq = Source.m_rPeakFreq;
 			Destination.m_nFirstValidBinOfSpectrum = Source.m_nFirstValidBinOfSpectrum;
+			Destination.m_dFreqResolution = Source.m_dFreqResolution;
 		}
 
 		// Constructor

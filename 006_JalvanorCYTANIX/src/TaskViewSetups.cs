@@ -265,13 +265,20 @@ namespace Jalvanor.CYTANIX
           if(saveFileDialog.ShowDialog() == DialogResult.OK)
           {
             // The 550 control is checked first, then RM2. The 520 control gets the save when
-            // neither of those is shown.
-            if(m_550Control.Visible)
-              m_550Control.Save(saveFileDialog.FileName);
-            else if(m_RM2Control.Visible)
-              m_RM2Control.Save(saveFileDialog.FileName);
-            else
-              m_520Control.Save(saveFileDialog.FileName);
+            // neither of those is shown. A file that could not be written is reported.
+            try
+            {
+              if(m_550Control.Visible)
+                m_550Control.Save(saveFileDialog.FileName);
+              else if(m_RM2Control.Visible)
+                m_RM2Control.Save(saveFileDialog.FileName);
+              else
+                m_520Control.Save(saveFileDialog.FileName);
+            }
+            catch(Exception e)
+            {
+              OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Hand);
+            }
           }
         }
       }

@@ -175,6 +175,7 @@ namespace Jalvanor.CYTANIX.Tests
 			Assert.True(m_View.N550.Visible);
 
 			m_View.N550.Save(Path.Combine(m_strDir, "b.nbc"));
+			Assert.Throws<DirectoryNotFoundException>(() => m_View.N550.Save(Path.Combine(m_strDir, "missing", "c.nbc")));
 			Version fw;
 			string strDevice, strCmd, strValue;
 			((CSetup550)CSetupSet.LoadSetups(Path.Combine(m_strDir, "550_b.nbc"), out fw, out strDevice)[0]).GetValue(0, out strCmd, out strValue);

@@ -101,6 +101,18 @@ namespace Jalvanor.CYTANIX.Tests
             Assert.Throws<InvalidDataException>(() => Read(data));
         }
 
+        [Fact]
+        public void ASpectrumHeaderCopyKeepsTheFrequencyResolution()
+        {
+            CDatasetHeaderLFS lfs = new CDatasetHeaderLFS();
+            CDatasetHeaderLFS.CopyDatasetHeader(new CDatasetHeaderLFS { FrequResolution = 0.5, FirstValidBinOfSpectrum = 3 }, lfs);
+            CDatasetHeaderLFST lfst = new CDatasetHeaderLFST();
+            CDatasetHeaderLFST.CopyDatasetHeader(new CDatasetHeaderLFST { FrequResolution = 2.5 }, lfst);
+            Assert.Equal(0.5, lfs.FrequResolution);
+            Assert.Equal(3, lfs.FirstValidBinOfSpectrum);
+            Assert.Equal(2.5, lfst.FrequResolution);
+        }
+
         static CSetup[] SaveAndLoad(CSetup[] setups, bool device510, out string deviceType)
         {
             string path = Path.GetTempFileName();
