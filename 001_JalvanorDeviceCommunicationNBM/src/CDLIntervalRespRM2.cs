@@ -24,15 +24,14 @@ namespace Jalvanor.DeviceCommunication.NBM
 
             char[] sep = new char[] { ',' };
 
-            // The flag is set before parsing, so a short or malformed reply still counts as parsed
-            // and the values stay zero.
-            m_fParsed = true;
+            // A short or malformed reply is reported and does not count as parsed.
             try
             {
                 string[] strarr = m_strResp.Split(sep);
 
                 if (strarr.Length < 3)
                 {
+                    ParseErrorHandler();
                     return;
                 }
                 m_Interval = Int32.Parse(strarr[0]);
@@ -41,7 +40,10 @@ namespace Jalvanor.DeviceCommunication.NBM
             }
             catch 
             {
+                ParseErrorHandler();
+                return;
             }
+            m_fParsed = true;
         }
 
         public Boolean IsDatasetCorrupt

@@ -20,8 +20,8 @@ namespace Jalvanor.DeviceCommunication.NBM
 					{
 						string strTime	= m_strResp.Trim();
 						// Only the time of day matters. The date part comes from
-						// DateTime.ParseExact defaults. A failure yields 1.1.2000 01:00 with no
-						// error handler called.
+						// DateTime.ParseExact defaults. A failure yields 1.1.2000 01:00 and is
+						// reported to the error handler.
 						m_Time	= System.DateTime.ParseExact(
 							strTime,
 							@"HH:mm:ss",
@@ -32,6 +32,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 						Trace.WriteLine("0086");
 						Trace.Flush();
 						m_Time	= new DateTime(2000,1,1,1,0,0);
+						ParseErrorHandler();
 					}
 					m_fParsed = true;
 				}
