@@ -1212,11 +1212,12 @@ namespace Jalvanor.CYTANIX
                 double tmpValue;
                 if (Value < 0)
                 {
-                    // For negative values the degrees are rounded toward zero and the minutes are
+                    // For negative values the degrees are rounded toward zero and written after the
+                    // sign (-0.5 gives "-0°30.000"), and the minutes are
                     // negated, so the minutes part is never negative. Example: -12.5 becomes
                     // "-12°" and then -60 * (-12.5 - -12) = 30, giving "-12°30.000".
                     tmpValue = Math.Ceiling(Value);
-                    RetValue = tmpValue.ToString("0", NumberFormatInfo) + "°";
+                    RetValue = "-" + (-tmpValue).ToString("0", NumberFormatInfo) + "°";
 
                     tmpValue = -60 * (Value - tmpValue);
                     RetValue += tmpValue.ToString("00.000", NumberFormatInfo);

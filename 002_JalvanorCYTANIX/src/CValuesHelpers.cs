@@ -586,7 +586,7 @@ namespace Jalvanor.CYTANIX
         }
 
         /// <summary>
-        /// Header width: 2 leading columns, then 4 columns for the post-average view or 8 (E and H
+        /// Header width: 2 leading columns, then 2 columns for the post-average view or 8 (E and H
         /// blocks) for the other view, plus 3 for GPS. For example, the E/H view with GPS has 2 + 8
         /// + 3 = 13 columns.
         /// </summary>
@@ -595,7 +595,7 @@ namespace Jalvanor.CYTANIX
             string strTOR;
             int CountResultValuesPerMode = NrColumnsIdxAndDate;
             if (dshHST.TempGraphResultsDisplay == teNBM.Logging_RMS_Values)
-                CountResultValuesPerMode += NrColumnsValuesHST_RM2;
+                CountResultValuesPerMode += 2;
             else
                 CountResultValuesPerMode += (NrColumnsValuesHST_RM2 * 2);
             if (GPSDataVisible)
@@ -1975,8 +1975,9 @@ namespace Jalvanor.CYTANIX
         #endregion
 
         /// <summary>
-        /// One single-flag status array per bin that passes the zoom filter, starting from bin 0.
-        /// Each bin's spectrum value is checked against the per-unit limit in the stored unit.
+        /// One single-flag status array per bin that passes the zoom filter, starting from bin
+        /// FirstValidBinOfSpectrum - 1 as the value rows do. Each bin's spectrum value is checked
+        /// against the per-unit limit in the stored unit.
         /// </summary>
         public static string[][] GetColumnValueStringsLFS(CDatasetHeaderLFS dshLFS, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
         {
@@ -1987,7 +1988,7 @@ namespace Jalvanor.CYTANIX
             double freqRes = dshLFS.FrequResolution;
             List<byte[]> statusList = new List<byte[]>(nsds);
             
-            for (int i = 0; i < nsds; i++)
+            for (int i = dshLFS.FirstValidBinOfSpectrum - 1; i < nsds; i++)
             {
                 if (InsideZoomRangeLFS(nsds, i, freqRes, dshLFS.TempXMin, dshLFS.TempXMax, out freq))
                 {
@@ -2175,8 +2176,8 @@ namespace Jalvanor.CYTANIX
         }
 
         /// <summary>
-        /// One single-flag status array per bin in the zoom range, starting at bin 0, checked
-        /// against the per-unit limit.
+        /// One single-flag status array per bin in the zoom range, starting at bin
+        /// FirstValidBinOfSpectrum - 1 as the value rows do, checked against the per-unit limit.
         /// </summary>
         public static string[][] GetColumnValueStringsLFST(CDatasetHeaderLFST dshLFST, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
         {
@@ -2187,7 +2188,7 @@ namespace Jalvanor.CYTANIX
             double freqRes = dshLFST.FrequResolution;
             List<byte[]> statusList = new List<byte[]>(nsds);
 
-            for (int i = 0; i < nsds; i++)
+            for (int i = dshLFST.FirstValidBinOfSpectrum - 1; i < nsds; i++)
             {
                 if (InsideZoomRangeLFS(nsds, i, freqRes, dshLFST.TempXMin, dshLFST.TempXMax, out freq))
                 {
@@ -2624,7 +2625,7 @@ namespace Jalvanor.CYTANIX
                 if (InsideZoomRangeHST(nsds, i, Interval, dDuration, dshWPH.TempXMin, dshWPH.TempXMax, out hstSecs))
                 {
                     bytes = new byte[1];
-                    subds = (CSubDatasetWPH)SubDatasets[i];
+                    subds = (CSubDatasetWPH)SubDatasets[nsds - i - 1];
                     bytes[0] = SignalStatusForValueEHPLimit(dshWPH.Unit, subds.RssMax);
                     statusList.Add(bytes);
                 }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Globalization;
+using System.Linq;
 using Jalvanor.Constants.NBM;
 using Jalvanor.Datasets.NBM;
 using Jalvanor.Standard.NBM;
@@ -102,6 +103,7 @@ namespace Jalvanor.CYTANIX.Tests
 		[InlineData(-48.1234, "DMS", false, "48°7'24.2'' W")]
 		[InlineData(-12.5, "MINDEC", true, "-12°30.000")]
 		[InlineData(12.25, "MINDEC", false, "12°15.000")]
+		[InlineData(-0.5, "MINDEC", true, "-0°30.000")]		// below one degree the sign stays
 		[InlineData(12.25, "DEGDEC", true, "12.25000")]
 		[InlineData(0.0, "DMS", true, "0.0")]
 		public void GPSValueToString_WritesTheChosenFormat(double Value, string Format, bool Latitude, string Expected)
@@ -156,6 +158,9 @@ namespace Jalvanor.CYTANIX.Tests
 			Assert.Equal(new[] { "Index", "Date/Time", "ovlE", "MaxE", "AvgE", "MinE", "ovlH", "MaxH", "AvgH", "MinH" }, CValuesHelpers.GetColumnCaptionStringsHST(dsh, false));
 			string[] withGPS = CValuesHelpers.GetColumnCaptionStringsHST(dsh, true);
 			Assert.Equal(new object[] { 13, "Latitude", "Altitude" }, new object[] { withGPS.Length, withGPS[10], withGPS[12] });
+			dsh.TempGraphResultsDisplay = teNBM.Logging_RMS_Values;	// post-average view: as wide as its value rows
+			Assert.Equal(new[] { "Index", "Date/Time", "OVL (E,H)" }, CValuesHelpers.GetColumnCaptionStringsHST(dsh, false).Take(3));
+			Assert.Equal(new[] { 4, 7 }, new[] { CValuesHelpers.GetColumnCaptionStringsHST(dsh, false).Length, CValuesHelpers.GetColumnCaptionStringsHST(dsh, true).Length });
 		}
 
 		[Fact]
@@ -179,6 +184,36 @@ namespace Jalvanor.CYTANIX.Tests
 			ds.DatasetHeader.TempXMin = -1.5f;	// the last 1.5 s of a 3 s period
 			string[][] rows = CValuesHelpers.GetColumnValueStringsHST((CDatasetHeaderHST_RM2)ds.DatasetHeader, ds.SubDatasets, false);
 			Assert.Equal(new[] { "3", "2" }, Array.ConvertAll(rows, r => r[0]));
+		}
+
+		#endregion
+
+		#region CValuesHelpers: spectra and peak history
+
+		[Fact]
+		public void GetColumnValueStringsLFSAndLFST_FlagTheBinsTheyList()
+		{
+			// Bins 0 and 1 lie before the first valid bin 3 and are not listed; bin 3 is over the 10 µT limit.
+			float[] spectrum = { 50, 50, 5, 20 };
+			CDatasetHeaderLFS lfs = new CDatasetHeaderLFS { FirstValidBinOfSpectrum = 3, FrequResolution = 1, Unit = teNBM.ResultUnit_uT, TempUnit = teNBM.ResultUnit_uT, TempXMin = 0, TempXMax = 10 };
+			CDatasetHeaderLFST lfst = new CDatasetHeaderLFST { FirstValidBinOfSpectrum = 3, FrequResolution = 1, Unit = teNBM.ResultUnit_uT, TempUnit = teNBM.ResultUnit_uT, TempXMin = 0, TempXMax = 10 };
+			CValuesHelpers.GetColumnValueStringsLFS(lfs, spectrum.Select(v => (CSubDataset)new CSubDatasetLFS { Spectrum = v }).ToList(), out byte[][] statusLFS, false);
+			string[][] rows = CValuesHelpers.GetColumnValueStringsLFST(lfst, spectrum.Select(v => (CSubDataset)new CSubDatasetLFST { Spectrum = v }).ToList(), out byte[][] statusLFST, false);
+			Assert.Equal(new[] { "1", "2" }, rows.Select(r => r[0]));
+			Assert.Equal(new[] { new byte[] { 0 }, new byte[] { CValuesHelpers.SignalOD } }, statusLFS);
+			Assert.Equal(new[] { new byte[] { 0 }, new byte[] { CValuesHelpers.SignalOD } }, statusLFST);
+		}
+
+		[Fact]
+		public void GetColumnValueStringsWPH_FlagsTheRowsNewestFirst()
+		{
+			// Three 1 s segments; only the oldest is over the 10 µT limit. Rows list the newest first.
+			CDatasetHeaderWPH dsh = new CDatasetHeaderWPH { HistoryTimeScaleWPeakMethod = 1, SampleRate = 1, TimeProgressCurrentSegment = 1, StoringDateTime = new DateTime(2021, 3, 5, 14, 0, 0),
+				Unit = teNBM.ResultUnit_uT, TempUnit = teNBM.ResultUnit_uT, TempXMin = -10, TempXMax = 0 };
+			List<CSubDataset> subs = new List<CSubDataset> { new CSubDatasetWPH { RssMax = 20 }, new CSubDatasetWPH { RssMax = 5 }, new CSubDatasetWPH { RssMax = 6 } };
+			string[][] rows = CValuesHelpers.GetColumnValueStringsWPH(dsh, subs, out byte[][] status, false);
+			Assert.Equal(new[] { "3", "2", "1" }, rows.Select(r => r[0]));
+			Assert.Equal(new[] { new byte[] { 0 }, new byte[] { 0 }, new byte[] { CValuesHelpers.SignalOD } }, status);
 		}
 
 		#endregion
