@@ -238,7 +238,7 @@ namespace Jalvanor.CYTANIX
         protected virtual void RegisterToEvents()
         {
             // These are static events. While the handlers stay attached, they keep this control
-            // reachable and they run on every format change.
+            // reachable and they run on every format change, so Dispose removes them.
             CSharedObjects.TimeFormatChanged += HandleTimeFormatChanged;
             CSharedObjects.DateFormatChanged += HandleDateFormatChanged;
             CSharedObjects.GPSFormatChanged += HandleGPSFormatChanged;
@@ -282,7 +282,7 @@ namespace Jalvanor.CYTANIX
             // nothing.
             if (m_DatasetToDisplay != null)
             {
-                labelTime.Text = m_DatasetToDisplay.DatasetHeader.StoringDateTime.ToString(CApplicationSettings.TimeFormat, CSharedObjects.DateTimeFormatInfo);
+                labelTime.Text = CValuesChartHelpers.CalcCorrectedDateTime(m_DatasetToDisplay).ToString(CApplicationSettings.TimeFormat, CSharedObjects.DateTimeFormatInfo);
             }
         }
 
@@ -290,7 +290,7 @@ namespace Jalvanor.CYTANIX
         {
             if (m_DatasetToDisplay != null)
             {
-                labelDate.Text = m_DatasetToDisplay.DatasetHeader.StoringDateTime.ToString(CApplicationSettings.DateFormat, CSharedObjects.DateTimeFormatInfo);
+                labelDate.Text = CValuesChartHelpers.CalcCorrectedDateTime(m_DatasetToDisplay).ToString(CApplicationSettings.DateFormat, CSharedObjects.DateTimeFormatInfo);
             }
         }
 
@@ -346,6 +346,13 @@ namespace Jalvanor.CYTANIX
             if (disposing && (components != null))
             {
                 components.Dispose();
+            }
+            if (disposing)
+            {
+                CSharedObjects.TimeFormatChanged -= HandleTimeFormatChanged;
+                CSharedObjects.DateFormatChanged -= HandleDateFormatChanged;
+                CSharedObjects.GPSFormatChanged -= HandleGPSFormatChanged;
+                CSharedObjects.GPSHeightChanged -= HandleGPSHeightChanged;
             }
             base.Dispose(disposing);
         }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
+using System.Windows.Forms;
 using Jalvanor.Constants.NBM;
 using Jalvanor.Datasets.NBM;
 using Jalvanor.Standard.NBM;
@@ -214,6 +215,32 @@ namespace Jalvanor.CYTANIX.Tests
 			string[][] rows = CValuesHelpers.GetColumnValueStringsWPH(dsh, subs, out byte[][] status, false);
 			Assert.Equal(new[] { "3", "2", "1" }, rows.Select(r => r[0]));
 			Assert.Equal(new[] { new byte[] { 0 }, new byte[] { 0 }, new byte[] { CValuesHelpers.SignalOD } }, status);
+		}
+
+		#endregion
+
+		#region TaskViewDatasetBase
+
+		[Fact]
+		public void DatasetHeaderView_FormatChangeShowsTheCorrectedTimeUntilDisposed()
+		{
+			// A continuous dataset stored at 23:59:59 whose first value lies 500 samples at 250 Hz later.
+			CDatasetHeaderCON dsh = new CDatasetHeaderCON { DatasetFineType = teNBM.C1, SampleRate = 250, DeviceProductName = "NBM-550",
+				StoringDateTime = new DateTime(2021, 3, 5, 23, 59, 59) };
+			TaskViewDatasetBase view = new TaskViewDatasetBase();
+			view.CreateControl();
+			view.DatasetToDisplayChanged(new CDataset(dsh, new List<CSubDataset> { new CSubDatasetC1 { StoringTime = 500 } }));
+			Label date = DeviceMemoryTests.All(view).OfType<Label>().Single(l => l.Name == "labelDate");
+			Label time = DeviceMemoryTests.All(view).OfType<Label>().Single(l => l.Name == "labelTime");
+			CSharedObjects.OnTimeFormatChanged(EventArgs.Empty);
+			CSharedObjects.OnDateFormatChanged(EventArgs.Empty);
+			Assert.Equal(new[] { "2021-03-06", "00:00:01" }, new[] { date.Text, time.Text });
+
+			view.Dispose();
+			time.Text = date.Text = string.Empty;
+			CSharedObjects.OnTimeFormatChanged(EventArgs.Empty);
+			CSharedObjects.OnDateFormatChanged(EventArgs.Empty);
+			Assert.Equal(new[] { "", "" }, new[] { date.Text, time.Text });
 		}
 
 		#endregion
