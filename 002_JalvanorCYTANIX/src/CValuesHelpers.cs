@@ -2221,9 +2221,7 @@ namespace Jalvanor.CYTANIX
             {
                 if (InsideZoomRangeLFS(nsds, i, freqRes, dshLFST.TempXMin, dshLFST.TempXMax, out freq))
                 {
-                    // Four cells are allocated, but only three are filled before the GPS block, so
-                    // the fourth cell stays null when GPS is hidden.
-                    nResultColumns = 4;
+                    nResultColumns = 3;
                     if (GPSDataVisible)
                         nResultColumns += NrColumnsGpsHST;
                     strColumns = new string[nResultColumns];
@@ -2538,9 +2536,8 @@ namespace Jalvanor.CYTANIX
         }
         public static string[][] GetColumnValueStringsWPV(CDatasetHeaderWPV dshWPV, out byte[][] SignalStatus)
         {
-            SignalStatus = new byte[CVHConst.RowsPerContentValues2Rows][]
+            SignalStatus = new byte[CVHConst.RowsPerContentValues][]
             {
-                new byte[1],
                 new byte[1]
             };
             SignalStatus[0][0] = SignalStatusForValueEHPLimit(dshWPV.Unit, dshWPV.RssRT);

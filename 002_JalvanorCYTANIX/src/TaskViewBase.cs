@@ -48,7 +48,7 @@ public class TaskViewBase : System.Windows.Forms.UserControl
 
 	public System.Drawing.Point GetUpperLeftLocationPointToScreen()
 	{
-		return this.PointToScreen(this.Location);
+		return this.PointToScreen(System.Drawing.Point.Empty);
 	}
 
 	/// <summary>

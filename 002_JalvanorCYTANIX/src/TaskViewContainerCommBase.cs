@@ -194,6 +194,13 @@ public class TaskViewContainerCommBase : TaskViewContainerBase
 			{
 				components.Dispose();
 			}
+			if (CSharedObjects.CommManager != null)
+			{
+				CSharedObjects.CommManager.Connected		-= new Jalvanor.DeviceCommunication.NBM.ConnectedDelegate(CommManager_Connected);
+				CSharedObjects.CommManager.Disconnected	-= new Jalvanor.DeviceCommunication.NBM.DisconnectedDelegate(CommManager_Disconnected);
+			}
+			m_ImgConnect.Dispose();
+			m_ImgDisconnect.Dispose();
 		}
 		base.Dispose( disposing );
 	}
