@@ -509,7 +509,7 @@ namespace Jalvanor.CYTANIX
                 sVALUE_CALC_RES sRemovePreSum;
                 // While the window is not yet full, nothing is subtracted. After that, the oldest
                 // block leaves the sliding sum as each new one enters.
-                if (m_ValAvgQueue.Count < m_sAvgResults.nAvgSpan && m_sAvgResults.nTreset < m_nMaxAvgTime)
+                if (m_ValAvgQueue.Count <= m_sAvgResults.nAvgSpan && m_sAvgResults.nTreset < m_nMaxAvgTime)
                 {
                     sRemovePreSum.rdResultRSS = 0;
                     sRemovePreSum.rdResultRSS_S = 0;

@@ -101,6 +101,19 @@ namespace Jalvanor.CYTANIX.Tests
 		}
 
 		[Fact]
+		public void AverageOverAFullWindowIsTheMeanOfItsSamples()
+		{
+			CMeasFlow flow = Flow(1, 120);	// 30 s average: three blocks of 10 samples
+			flow.Set_ResultTyp(teNBM.NBM_LIVE_MEAS_AVG);
+			for (int i = 0; i < 40; i++)
+				Sample(flow, 1);
+			CSubDatasetHST_RM2 sub = null;
+			CMeasFlow.sDATA_HISTORY_HEADER_TEMP sHST;
+			flow.GetSubDataSetHST_RM2(ref sub, out sHST);
+			Assert.Equal(1 + 1 / 377.0, sHST.rfRssRT, 4);
+		}
+
+		[Fact]
 		public void HandlerMayChangeTheSetupWhileTheFlowRaisesItsEvent()
 		{
 			CMeasFlow flow = Flow(1, 120);
