@@ -365,6 +365,9 @@ namespace Jalvanor.CYTANIX
                     case teNBM.NBM_C2_ELECTRIC_WITHOUT_PED:
                     case teNBM.NBM_C2_MAGNETIC:
                         m_sMeasData.sSensorResults.rdResultRSS = sCIB_Results.rdResult1 * m_rdKorrFact;
+                        // The one sensor gives its field's value too, so the live value and the history show it.
+                        m_sMeasData.sSensorResults.rdResultRSS_E = m_CProbeDataResp.ConnectionType == teNBM.NBM_C2_MAGNETIC ? 0 : m_sMeasData.sSensorResults.rdResultRSS;
+                        m_sMeasData.sSensorResults.rdResultRSS_H = m_CProbeDataResp.ConnectionType == teNBM.NBM_C2_MAGNETIC ? m_sMeasData.sSensorResults.rdResultRSS : 0;
                         break;
                     case teNBM.NBM_POYNTING_VECTOR:
                         m_sMeasData.sSensorResults.rdResultRSS_E = sCIB_Results.rdResult1 * m_rdKorrFact;
