@@ -257,10 +257,12 @@ namespace Jalvanor.CYTANIX
         }
         /// <summary>
         /// An auto-stop record only ends the timer and is not queued. bFirstMeas clears every
-        /// statistic before the first sample is queued.
+        /// statistic before the first sample is queued. It holds the lock, so a setter on another
+        /// thread waits until the sample is processed.
         /// </summary>
         public void GetMeasDataCIB(ref sFLOW_VALUE_CIB sFlowVal, bool bFirstMeas)
         {
+            CheckLockedMeas();
             if (sFlowVal.eStopFlag == teNBM.NBM_TIMER_AUTO_STOP)
             {
                 m_fTimerRunning = false;
@@ -281,6 +283,7 @@ namespace Jalvanor.CYTANIX
                     m_nDataInd = m_nDATA_PROCESS;
                 }
             }
+            ResetLocekdMeas();
         }
         /// <summary>
         /// The order matters. Zeroing timing runs before the sample is used. TCS and history read
