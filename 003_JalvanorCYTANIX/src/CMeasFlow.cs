@@ -650,10 +650,11 @@ namespace Jalvanor.CYTANIX
         }
         public void StopTimerMeas()
         {
-            // A stop while zeroing waits on history moves the wait to the TCS interval instead.
-            if (m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH)
+            // A stop while zeroing waits on the TCS interval moves the wait to the history interval
+            // instead, as no TCS interval finishes once the timer is stopped.
+            if (m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH)
             {
-                m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH;
+                m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH;
             }
         }
         private void TCS_ResetValue()
