@@ -257,10 +257,12 @@ namespace Jalvanor.CYTANIX
         }
         /// <summary>
         /// An auto-stop record only ends the timer and is not queued. bFirstMeas clears every
-        /// statistic before the first sample is queued.
+        /// statistic before the first sample is queued. It holds the lock, so a setter on another
+        /// thread waits until the sample is processed.
         /// </summary>
         public void GetMeasDataCIB(ref sFLOW_VALUE_CIB sFlowVal, bool bFirstMeas)
         {
+            CheckLockedMeas();
             if (sFlowVal.eStopFlag == teNBM.NBM_TIMER_AUTO_STOP)
             {
                 m_fTimerRunning = false;
@@ -281,6 +283,7 @@ namespace Jalvanor.CYTANIX
                     m_nDataInd = m_nDATA_PROCESS;
                 }
             }
+            ResetLocekdMeas();
         }
         /// <summary>
         /// The order matters. Zeroing timing runs before the sample is used. TCS and history read
@@ -365,6 +368,9 @@ namespace Jalvanor.CYTANIX
                     case teNBM.NBM_C2_ELECTRIC_WITHOUT_PED:
                     case teNBM.NBM_C2_MAGNETIC:
                         m_sMeasData.sSensorResults.rdResultRSS = sCIB_Results.rdResult1 * m_rdKorrFact;
+                        // The one sensor gives its field's value too, so the live value and the history show it.
+                        m_sMeasData.sSensorResults.rdResultRSS_E = m_CProbeDataResp.ConnectionType == teNBM.NBM_C2_MAGNETIC ? 0 : m_sMeasData.sSensorResults.rdResultRSS;
+                        m_sMeasData.sSensorResults.rdResultRSS_H = m_CProbeDataResp.ConnectionType == teNBM.NBM_C2_MAGNETIC ? m_sMeasData.sSensorResults.rdResultRSS : 0;
                         break;
                     case teNBM.NBM_POYNTING_VECTOR:
                         m_sMeasData.sSensorResults.rdResultRSS_E = sCIB_Results.rdResult1 * m_rdKorrFact;
@@ -509,7 +515,7 @@ namespace Jalvanor.CYTANIX
                 sVALUE_CALC_RES sRemovePreSum;
                 // While the window is not yet full, nothing is subtracted. After that, the oldest
                 // block leaves the sliding sum as each new one enters.
-                if (m_ValAvgQueue.Count < m_sAvgResults.nAvgSpan && m_sAvgResults.nTreset < m_nMaxAvgTime)
+                if (m_ValAvgQueue.Count <= m_sAvgResults.nAvgSpan && m_sAvgResults.nTreset < m_nMaxAvgTime)
                 {
                     sRemovePreSum.rdResultRSS = 0;
                     sRemovePreSum.rdResultRSS_S = 0;
@@ -644,10 +650,11 @@ namespace Jalvanor.CYTANIX
         }
         public void StopTimerMeas()
         {
-            // A stop while zeroing waits on history moves the wait to the TCS interval instead.
-            if (m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH)
+            // A stop while zeroing waits on the TCS interval moves the wait to the history interval
+            // instead, as no TCS interval finishes once the timer is stopped.
+            if (m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH)
             {
-                m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH;
+                m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH;
             }
         }
         private void TCS_ResetValue()
