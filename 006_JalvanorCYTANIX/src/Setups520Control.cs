@@ -524,13 +524,15 @@ namespace Jalvanor.CYTANIX
             // Every step's reply is cast to CErrorCodeResp, so every set command in this chain
             // must answer with that type.
             CErrorCodeResp RespError = (CErrorCodeResp)Resp;
-            // An error code is only logged, and the chain goes on with the next parameter. The
-            // logged state is the step about to run, not the one that failed: 0 means the
-            // averaging-time reply, 2 the unit reply, 3 the alarm-function reply.
+            // An error code is logged and ends the chain, and the user is told instead of the
+            // success box. The logged state is the step about to run, not the one that failed: 0
+            // means the averaging-time reply, 2 the unit reply, 3 the alarm-function reply.
             if (RespError.SuccessfullyParsed == true && RespError.ErrorCode != 0)
             {
                 Trace.WriteLine("0150\t" + RespError.ErrorCode + " " + this.m_nSetSetupParaState);
                 Trace.Flush();
+                OKBox.ShowDialog("Setups not overwritten: device error " + RespError.ErrorCode + ".", CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
+                return;
             }
 
             CCommand oCmd = null;
@@ -586,9 +588,8 @@ namespace Jalvanor.CYTANIX
                     ((CSetSpatialAvgModeCmd)oCmd).SpatialAvgMode = this.m_CurrentSetup520.SpatialAvgMode.ToString();
                     break;
 
-                // Reached on the reply to the spatial-mode command, whatever error codes came back
-                // before. If the link dropped earlier, the chain stopped and this dialog never
-                // appears.
+                // Reached on the reply to the spatial-mode command when no step was rejected. If
+                // the link dropped earlier, the chain stopped and this dialog never appears.
                 case 9:
                     OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsSentText"), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.INFORMATION);
                     return;

@@ -49,6 +49,8 @@ namespace Jalvanor.CYTANIX
             Spare,            
         };
         private bool m_fComboboxesFilled = false;
+        /// <summary>Set when the device took a factory reset; the read-back chain then confirms it.</summary>
+        private bool m_fRestoreDefaultsSent = false;
         public TaskViewSetups Owner;
         private System.ComponentModel.IContainer components;
         private Panel panelRight;
@@ -316,6 +318,7 @@ namespace Jalvanor.CYTANIX
         public void ReadFromDevice()
         {
             this.m_nGetSetupParaState = 0;
+            this.m_fRestoreDefaultsSent = false;
 
             CGetAlarmThrLCmd Cmd = new CGetAlarmThrLCmd();
             Cmd.ResponseHandler = new ResponseHandlerDelegate(this.HandleGetSetupPara);
@@ -512,8 +515,9 @@ namespace Jalvanor.CYTANIX
                     CSharedObjects.CommManager.EnqueueCmd(0, CNextCmd);
                 }
             }
-            else if ((int)comboboxFactoryDefaults.SelectedValue == (int)EnumDevice.ERestoreDefaults.EMYES)
+            else if (this.m_fRestoreDefaultsSent)
             {
+                this.m_fRestoreDefaultsSent = false;
                 comboboxFactoryDefaults.SelectedValue = (int)EnumDevice.ERestoreDefaults.EMNO;
                 OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsSentText"), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Info);
             }
@@ -527,6 +531,10 @@ namespace Jalvanor.CYTANIX
                 Trace.WriteLine("0" + "150" + "\t" + CmdRespErr.ErrorCode + " "
                 + this.m_nSetSetupParaState);
                 Trace.Flush();
+                // A rejected parameter ends the chain, and the user is told instead of the success box.
+                OKBox.ShowDialog("Setups not overwritten: device error " + CmdRespErr.ErrorCode + ".",
+                        CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
+                return;
             }       
 
             CCommand CNextCmd = null;
@@ -561,7 +569,8 @@ namespace Jalvanor.CYTANIX
                     break;
 
                 case 2:
-					if (this.comboboxes[(int)EComboBoxIndex.AlarmMode].Enabled)
+					// An unrecognised mode (-1) has no device keyword, so the device keeps its own.
+					if (this.comboboxes[(int)EComboBoxIndex.AlarmMode].Enabled && this.m_CurrentSetupRM2.AlarmMode >= 0)
                     {
                         CNextCmd = new CSetAlarmModeCmd();
                         ((CSetAlarmModeCmd)CNextCmd).AlarmMode = this.cmdAlarmMode[this.m_CurrentSetupRM2.AlarmMode];
@@ -614,12 +623,16 @@ namespace Jalvanor.CYTANIX
             }
 
             // When a step is skipped, no command is enqueued, so no further response arrives to
-            // drive the next state. The chain therefore waits for another call into this handler.
+            // drive the next state. The handler therefore runs the next state at once.
             if (CNextCmd != null && CSharedObjects.CommManager.IsConnected)
             {
                 this.m_nSetSetupParaState++;
                 CNextCmd.ResponseHandler = new ResponseHandlerDelegate(this.HandleSetSetupPara);
                 CSharedObjects.CommManager.EnqueueCmd(0, CNextCmd);
+            }
+            else if (CNextCmd == null)
+            {
+                this.HandleSetSetupPara(Resp);
             }
         }
 
@@ -631,10 +644,14 @@ namespace Jalvanor.CYTANIX
                 Trace.WriteLine("0" + "150" + "\t" + CmdRespErr.ErrorCode + " "
                    + this.m_nSetSetupParaState);
                 Trace.Flush();
+                OKBox.ShowDialog("Setups not overwritten: device error " + CmdRespErr.ErrorCode + ".",
+                        CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
+                return;
             }
             // The device is read again after a reset so that the form shows the values now in
-            // force.
+            // force, and the end of that read confirms the reset.
             this.ReadFromDevice();
+            this.m_fRestoreDefaultsSent = true;
         }
         #endregion
                 

@@ -1,6 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using Jalvanor.Constants.NBM;
@@ -29,6 +31,7 @@ namespace Jalvanor.CYTANIX.Tests
 		private readonly System.Windows.Forms.Timer m_BoxCloser = new System.Windows.Forms.Timer { Interval = 100 };
 		private readonly string m_strDir = Path.Combine(Path.GetTempPath(), "CYTANIX-cfg-" + Guid.NewGuid().ToString("N"));
 		private int m_nBoxes;
+		private readonly List<string> m_lstBoxTexts = new List<string>();
 
 		public ConfigurationTests()
 		{
@@ -42,6 +45,7 @@ namespace Jalvanor.CYTANIX.Tests
 				foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm" && !f.InvokeRequired).ToArray())
 				{
 					m_nBoxes++;
+					m_lstBoxTexts.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
 					f.Close();
 				}
 			};
@@ -98,12 +102,12 @@ namespace Jalvanor.CYTANIX.Tests
 			return CSetupSet.LoadSetups(Path.Combine(m_strDir, strPrefix + "read.nbc"), out fw, out strDevice)[0];
 		}
 
-		/// <summary>Sends the shown setup; the chain ends with the "sent" message box.</summary>
-		private void Send()
+		/// <summary>Sends the shown setup; the chain ends with the "sent" message box, or the box that starts with strLastBox.</summary>
+		private void Send(string strLastBox = null)
 		{
-			int nBoxes = m_nBoxes;
+			m_lstBoxTexts.Clear();
 			m_View.SendToDevice();
-			Pump(() => m_nBoxes > nBoxes);
+			Pump(() => m_lstBoxTexts.Any(t => t.StartsWith(strLastBox ?? CDictionary.GetDictionaryEntry("SetupsSentText"))));
 		}
 
 		[Fact]
@@ -121,6 +125,20 @@ namespace Jalvanor.CYTANIX.Tests
 				Send();
 				setup = (CSetupRM2)ReadSaveAndLoad(() => m_View.RM2.SetupsDisplayState, m_View.RM2.Save, "RM2_");
 				Assert.Equal(new[] { 10, 40, 1, 360, 0 }, new[] { setup.AlarmThrL, setup.AlarmThrH, setup.AlarmMode, setup.LogRate, setup.SensorIntegrationTime });
+
+				// An alarm mode the program did not recognise (-1) is not written: the device keeps its own, the rest is sent.
+				setup.AlarmMode = -1;
+				setup.LogRate = 60;
+				m_View.RM2.Open(new[] { setup }, CSharedObjects.ConnectedDeviceFWVersion);
+				Send();
+				setup = (CSetupRM2)ReadSaveAndLoad(() => m_View.RM2.SetupsDisplayState, m_View.RM2.Save, "RM2_");
+				Assert.Equal(new[] { 1, 60 }, new[] { setup.AlarmMode, setup.LogRate });
+
+				// A write the device rejects (an integration time with no keyword goes out empty) is reported, not the "sent" box.
+				setup.SensorIntegrationTime = 2;
+				m_View.RM2.Open(new[] { setup }, CSharedObjects.ConnectedDeviceFWVersion);
+				Send("Setups not overwritten: device error 400");
+				Assert.DoesNotContain(CDictionary.GetDictionaryEntry("SetupsSentText"), m_lstBoxTexts);
 			}
 		}
 
