@@ -86,6 +86,17 @@ namespace Jalvanor.CYTANIX.Tests
 			Assert.All(Index.Rows.Cast<DataRow>(), r => Assert.False((bool)r["Selected"]));
 		}
 
+		/// <summary>Play is offered for a marked dataset with a voice comment (DL_INFO? says COMMENT), not for the first, which has none.</summary>
+		[Fact]
+		public void PlayIsOfferedForTheDatasetWithAVoiceComment()
+		{
+			DataGridView grid = All(m_Task.DockWindowIndexContent).OfType<DataGridView>().Single();
+			Button play = All(m_Task.DockWindowIndexContent).OfType<Button>().Single(b => b.Text == CDictionary.GetDictionaryEntry("buttonIndexPlay"));
+			Assert.False(play.Enabled);
+			grid.CurrentCell = grid.Rows[1].Cells[1];
+			Pump(() => play.Enabled);
+		}
+
 		/// <summary>Delete All: the wizard's delete button empties the stand-in and the index read again; Cancel or closing the wizard keeps all.</summary>
 		[Theory]
 		[InlineData("buttonWSDelAllDevMem", 0)]
