@@ -42,7 +42,7 @@ namespace Jalvanor.CYTANIX
     private  bool m_fScreenCmdSent;
     /// <summary>
     /// Retry counter shared by the remote off and remote on handlers; reset to 0 before the remote
-    /// on sequence starts.
+    /// off and the remote on sequence start.
     /// </summary>
     private int m_nRemoteRetries;
 
@@ -221,6 +221,7 @@ namespace Jalvanor.CYTANIX
         // Subscribed only once the lock is held; _Close removes it again.
         CSharedObjects.CommManager.Disconnected += disconn;
         //if remote then switch off the remote lamp
+        m_nRemoteRetries = 0;
         SetRemoteOFF();
       }
       else
@@ -258,6 +259,7 @@ namespace Jalvanor.CYTANIX
           //catch Exception from wrong file name etc
           System.Diagnostics.Trace.WriteLine("0134\t" + e.GetType().ToString());
           System.Diagnostics.Trace.Flush();
+          OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
         }
       }
     }
@@ -330,6 +332,8 @@ namespace Jalvanor.CYTANIX
       // re-enable the controls.
       m_fScreenCmdSent = false;
       CScreenshotResp rsp = (CScreenshotResp)Resp;
+      // The screenshot shown so far is released once replaced; the placeholders are kept.
+      Image OldImage = pictureBox.Image;
       if (rsp.BitmapStream != null)
       {
           pictureBox.Image = System.Drawing.Image.FromStream(rsp.BitmapStream);
@@ -342,6 +346,8 @@ namespace Jalvanor.CYTANIX
         // A missing bitmap falls back to the placeholder, which also keeps Save disabled later.
         if (m_fConnectedDeviceIs520) { pictureBox.Image = m_EmptyImage520; } else { pictureBox.Image = m_EmptyImage550; };
       }
+      if (OldImage != m_EmptyImage520 && OldImage != m_EmptyImage550)
+        OldImage.Dispose();
 
       if (checkBoxWSBmpDownloadCyclic.Checked)
       { //new screenshot after delay
