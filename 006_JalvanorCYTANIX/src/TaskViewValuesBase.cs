@@ -744,9 +744,10 @@ namespace Jalvanor.CYTANIX
 			nRow = dataGridView1.Rows.Add(sValues[0]);
 			dataGridView1.AutoResizeRow(nRow);
 			nHeight += dataGridView1.Rows[nRow].Height;
-			// Only the first color flag of the main row is checked, and it colors grid column 0.
+			// Only the first color flag of the main row is checked, and it colors the value column
+			// (grid column 2), as in the subdataset table below.
 			if (byColor[0][0] == 2)
-				dataGridView1[0, nRow].Style.ForeColor = System.Drawing.Color.Red;
+				dataGridView1[2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 
 			//set caption of dataGridView1
 			ShowLabelCaptionDVG1();
