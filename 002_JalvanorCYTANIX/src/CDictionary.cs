@@ -327,6 +327,7 @@ namespace Jalvanor.CYTANIX
             DefaultDictionary.Add("OFDSetupsFilter", "Setup Files (*.nbc)|*.nbc|All Files (*.*)|*.*");
             DefaultDictionary.Add("labelReadOutSetups", "Query Result:");
             DefaultDictionary.Add("SetupsSentText","All setups have been overwritten successfully.");
+            DefaultDictionary.Add("SetupsNotSentText", "Setups not overwritten: device error $01$.");
 
             DefaultDictionary.Add("labelStandards", "Standards:");
             DefaultDictionary.Add("labelUserStndDevice", "User Standard - Device:");

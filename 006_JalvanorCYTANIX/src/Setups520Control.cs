@@ -531,7 +531,7 @@ namespace Jalvanor.CYTANIX
             {
                 Trace.WriteLine("0150\t" + RespError.ErrorCode + " " + this.m_nSetSetupParaState);
                 Trace.Flush();
-                OKBox.ShowDialog("Setups not overwritten: device error " + RespError.ErrorCode + ".", CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
+                OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsNotSentText").Replace("$01$", RespError.ErrorCode.ToString()), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
                 return;
             }
 

@@ -532,7 +532,7 @@ namespace Jalvanor.CYTANIX
                 + this.m_nSetSetupParaState);
                 Trace.Flush();
                 // A rejected parameter ends the chain, and the user is told instead of the success box.
-                OKBox.ShowDialog("Setups not overwritten: device error " + CmdRespErr.ErrorCode + ".",
+                OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsNotSentText").Replace("$01$", CmdRespErr.ErrorCode.ToString()),
                         CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
                 return;
             }       
@@ -644,7 +644,7 @@ namespace Jalvanor.CYTANIX
                 Trace.WriteLine("0" + "150" + "\t" + CmdRespErr.ErrorCode + " "
                    + this.m_nSetSetupParaState);
                 Trace.Flush();
-                OKBox.ShowDialog("Setups not overwritten: device error " + CmdRespErr.ErrorCode + ".",
+                OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsNotSentText").Replace("$01$", CmdRespErr.ErrorCode.ToString()),
                         CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Error);
                 return;
             }

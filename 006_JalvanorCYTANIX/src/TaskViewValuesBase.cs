@@ -1539,6 +1539,13 @@ namespace Jalvanor.CYTANIX
 			{
 				components.Dispose();
 			}
+			if (disposing)
+			{
+				CSharedObjects.TimeFormatChanged -= HandleDateTimeChanges;
+				CSharedObjects.DateFormatChanged -= HandleDateTimeChanges;
+				CSharedObjects.GPSFormatChanged -= HandleGPSValuesChanges;
+				CSharedObjects.GPSHeightChanged -= HandleGPSValuesChanges;
+			}
 			base.Dispose(disposing);
 		}
 
