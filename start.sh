@@ -13,5 +13,5 @@ if [ "$device" != none ]; then
   while [ ! -e /dev/ttyUSB0 ]; do sleep 0.2; done
   export LD_PRELOAD="$PWD/stubs/Meter/bin/libptyshim.so"
 fi
-EXE=007_JalvanorCYTANIX/src/bin/Debug/net48/CYTANIX.exe
+EXE=CYTANIX/bin/Debug/net48/CYTANIX.exe
 if [ -z "$DISPLAY" ]; then xvfb-run -a -s "-screen 0 1400x900x24" mono "$EXE" "$@"; else mono "$EXE" "$@"; fi
