@@ -38,7 +38,7 @@ namespace Jalvanor.DeviceCommunication.NBM
             teNBM eDSType = (teNBM)Enum.Parse(typeof(teNBM), astrValues[idx++]);
 
             DSHeader.DatasetFineType = eDSType;
-            DSHeader.StandardName = CResponseHelper.GetUnmodifyedString(astrValues[idx++]);
+            DSHeader.StandardName = CResponseHelper.GetUnmodifiedString(astrValues[idx++]);
             // The records are field strengths in V/m (E) and A/m (H).
             DSHeader.Unit = DSHeader.FirstDisplayUnit = teNBM.Nbm_V2_m2;
             DSHeader.AutoZeroInterval = "";

@@ -30,16 +30,16 @@ namespace Jalvanor.DeviceCommunication.NBM
                     ParseErrorHandler();
                     return;
                 }
-                m_strProductName = CResponseHelper.GetUnmodifyedString(astrResp[0]);
-                m_strSerialNumber = CResponseHelper.GetUnmodifyedString(astrResp[1]);
-                m_strPartNumber = CResponseHelper.GetUnmodifyedString(astrResp[2]);
+                m_strProductName = CResponseHelper.GetUnmodifiedString(astrResp[0]);
+                m_strSerialNumber = CResponseHelper.GetUnmodifiedString(astrResp[1]);
+                m_strPartNumber = CResponseHelper.GetUnmodifiedString(astrResp[2]);
                 m_eDeviceType = (EnumDeviceTypes)Enum.Parse(typeof(EnumDeviceTypes), astrResp[3].Trim());
                 m_FirmwareVersion = new Version(astrResp[4].Trim());
                 m_CalibrationDate = DateTime.ParseExact(astrResp[5].Trim(), "dd.MM.yy", DateTimeFormatInfo.InvariantInfo);
                 m_CalibrationDueDate = DateTime.ParseExact(astrResp[6].Trim(), "dd.MM.yy", DateTimeFormatInfo.InvariantInfo);
                 m_astrOptions = new string[astrResp.Length - 7];
                 for (int i = 0; i < m_astrOptions.Length; i++)
-                    m_astrOptions[i] = CResponseHelper.GetUnmodifyedString(astrResp[i + 7]);
+                    m_astrOptions[i] = CResponseHelper.GetUnmodifiedString(astrResp[i + 7]);
             }
             catch
             {

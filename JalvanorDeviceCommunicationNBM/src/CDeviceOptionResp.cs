@@ -33,7 +33,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 					return;
 				}
 				m_eState = (teState)Enum.Parse (typeof(teState), arstrResp[0].Trim());
-				m_strName = CResponseHelper.GetUnmodifyedString( arstrResp[1] );
+				m_strName = CResponseHelper.GetUnmodifiedString( arstrResp[1] );
 			}
 
 			catch

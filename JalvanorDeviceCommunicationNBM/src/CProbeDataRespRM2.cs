@@ -136,9 +136,9 @@ namespace Jalvanor.DeviceCommunication.NBM
                     j = 0;
                     m_nValidProbe = int.Parse(astrSeparated[j++]);                              //header.wDataValid	= WORD( 90 )		
                     m_nVersionDataFormat = int.Parse(astrSeparated[j++]);                       //headerVersion.wVersion = 4
-                    m_strProdID = CResponseHelper.GetUnmodifyedString(astrSeparated[j++]);       //header.ProdID	= 'B-133'
-                    m_strProbeName = CResponseHelper.GetUnmodifyedString(astrSeparated[j++]);    //header.Ident		= 'AD5 8953'
-                    m_strSerialNo = CResponseHelper.GetUnmodifyedString(astrSeparated[j++]);     //header.SerialNum	= '19XY86'
+                    m_strProdID = CResponseHelper.GetUnmodifiedString(astrSeparated[j++]);       //header.ProdID	= 'B-133'
+                    m_strProbeName = CResponseHelper.GetUnmodifiedString(astrSeparated[j++]);    //header.Ident		= 'AD5 8953'
+                    m_strSerialNo = CResponseHelper.GetUnmodifiedString(astrSeparated[j++]);     //header.SerialNum	= '19XY86'
                     m_CalDate = DateTime.ParseExact(astrSeparated[j++].Trim(),
                         "dd.MM.yy",
                         NumberFormatInfo.InvariantInfo);                                       //header.CalDate	= '04.07.13'
@@ -146,7 +146,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                     // follow stay aligned.
                     j++;                                                                        //header.LastData	= DATE( '04.07.13', '07:48:22',  [00:00:00], [+0100], 0 )
                     m_eShapedProbe = (teNBM)Enum.Parse(typeof(teNBM), astrSeparated[j++]);       //header.IsotropicType	= 'NO'
-                    m_strStndName = CResponseHelper.GetUnmodifyedString(
+                    m_strStndName = CResponseHelper.GetUnmodifiedString(
                         astrSeparated[j++]);                                 						//header.IsotropicName	= 'Kein Labor'
                     // Not read from the reply; the ordering number and reference field strength
                     // are fixed values.
@@ -392,7 +392,7 @@ namespace Jalvanor.DeviceCommunication.NBM
         /// Reverses the masking from ModifyStringsInResponse and trims the result. A literal #' in
         /// the reply text would also turn into a comma here.
         /// </summary>
-        public static string GetUnmodifyedString(string s)
+        public static string GetUnmodifiedString(string s)
         {
             return s.Replace("#'", ",").Trim();
         }

@@ -31,8 +31,8 @@ namespace Jalvanor.DeviceCommunication.NBM
                     ParseErrorHandler();
                     return;
                 }
-                m_strProductName = CResponseHelper.GetUnmodifyedString(astrResp[0]);
-                m_strSerialNumber = CResponseHelper.GetUnmodifyedString(astrResp[1]);
+                m_strProductName = CResponseHelper.GetUnmodifiedString(astrResp[0]);
+                m_strSerialNumber = CResponseHelper.GetUnmodifiedString(astrResp[1]);
                 m_CalibrationDate = DateTime.ParseExact(astrResp[2].Trim(), "dd.MM.yy", DateTimeFormatInfo.InvariantInfo);
                 m_CalibrationDueDate = DateTime.ParseExact(astrResp[3].Trim(), "dd.MM.yy", DateTimeFormatInfo.InvariantInfo);
                 m_eFieldType = (teNBM)Enum.Parse(typeof(teNBM), astrResp[4].Trim());
@@ -40,7 +40,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                 for (int i = 0; i < 4; i++)
                     m_arFreqLimits[i] = float.Parse(astrResp[5 + i], NumberFormatInfo.InvariantInfo);
                 m_eShaped = (teNBM)Enum.Parse(typeof(teNBM), astrResp[9].Trim());
-                m_strStandardName = CResponseHelper.GetUnmodifyedString(astrResp[10]);
+                m_strStandardName = CResponseHelper.GetUnmodifiedString(astrResp[10]);
             }
             catch
             {

@@ -39,7 +39,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                 
 				stnd = new CStandard();
                 // E-Field
-                stnd.StandardName = CResponseHelper.GetUnmodifyedString(astrSeparated[i++]);
+                stnd.StandardName = CResponseHelper.GetUnmodifiedString(astrSeparated[i++]);
 
                 stnd.EStartFrequency = Double.Parse(astrSeparated[i++], NumberFormatInfo.InvariantInfo);
                 Int32 nCountE = Int32.Parse(astrSeparated[i++]);

@@ -30,7 +30,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 					return;
 				}
 				m_nIndex		= Int32.Parse(astrSeparated[0]);
-				m_strStndName	= CResponseHelper.GetUnmodifyedString( astrSeparated[1] );
+				m_strStndName	= CResponseHelper.GetUnmodifiedString( astrSeparated[1] );
 			}
 			catch
 			{

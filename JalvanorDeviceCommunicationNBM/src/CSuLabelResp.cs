@@ -19,7 +19,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 			try
 			{
 				string str = CResponseHelper.ModifyStringsInResponse( m_strResp );
-				m_strSuLabel = CResponseHelper.GetUnmodifyedString( str );
+				m_strSuLabel = CResponseHelper.GetUnmodifiedString( str );
 			}
 			catch
 			{
