@@ -37,11 +37,11 @@ namespace Jalvanor.DeviceCommunication.NBM
 				}
 				for(int i=0; i<n; i++)
 				{
-					string str1 = CResponseHelper.GetUnmodifiedString( astrSeparated[j++] );
-					string str2 = CResponseHelper.GetUnmodifiedString( astrSeparated[j++] );
+					string strSCPICommand = CResponseHelper.GetUnmodifiedString( astrSeparated[j++] );
+					string strValue = CResponseHelper.GetUnmodifiedString( astrSeparated[j++] );
 					// Values are applied as they are read. If a later pair fails, the earlier ones
 					// stay set in m_CSetup550.
-					m_CSetup550.SetValue(str1, str2);
+					m_CSetup550.SetValue(strSCPICommand, strValue);
 				}
 			}
 			catch
