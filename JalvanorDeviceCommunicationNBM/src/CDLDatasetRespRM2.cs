@@ -35,9 +35,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                                     "dd.MM.yy HH:mm:ss", DateTimeFormatInfo.InvariantInfo);
             // This field is skipped; the type is always at index 4 of the array.
             idx++; //Dump time not used any more
-            teNBM eDSType = (teNBM)Enum.Parse(typeof(teNBM), astrValues[idx++]);
-
-            DSHeader.DatasetFineType = eDSType;
+            DSHeader.DatasetFineType = (teNBM)Enum.Parse(typeof(teNBM), astrValues[idx++]);
             DSHeader.StandardName = CResponseHelper.GetUnmodifiedString(astrValues[idx++]);
             // The records are field strengths in V/m (E) and A/m (H).
             DSHeader.Unit = DSHeader.FirstDisplayUnit = teNBM.Nbm_V2_m2;

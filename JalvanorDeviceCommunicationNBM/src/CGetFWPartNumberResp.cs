@@ -21,8 +21,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 			try
 			{
 				//einfache Stringantwort z.B. 'BB60A'
-                string strFWPart  = m_strResp.Trim();                                
-                m_strFWPartNumber = strFWPart; 
+                m_strFWPartNumber = m_strResp.Trim();
 			}
 			catch
 			{
