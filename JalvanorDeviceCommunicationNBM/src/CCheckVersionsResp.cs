@@ -44,7 +44,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                 m_strFirmwareState = astrSeparated[i++].Trim();
 
                 // Index i is not advanced after this read because it is the last field.
-                str = astrSeparated[i].Trim().Remove(0, 1); str += ".0"; ;
+                str = astrSeparated[i].Trim().Remove(0, 1); str += ".0";
                 m_FWVersion = new Version(str);
 			}
 			catch

@@ -20,7 +20,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 					{
 						// Fails only on a null reply. The flag is still set, so the result is then
 						// an empty string.
-						m_strTrimmedResp = m_strResp.Trim();;
+						m_strTrimmedResp = m_strResp.Trim();
 					}
 					catch{ this.ParseErrorHandler(); }
 					m_fParsed = true;
