@@ -76,8 +76,8 @@ namespace Jalvanor.Setup.NBM
             {
                Attr.Value = "NBM-550";
 
-               CSetup550Version Version = new CSetup550Version();
-               Version.GetReadVersionForSetup( FirmwareVersion, out eReadWritePos );
+               CSetup550Version SetupVersion = new CSetup550Version();
+               SetupVersion.GetReadVersionForSetup( FirmwareVersion, out eReadWritePos );
             }
             else if( Setups.GetType() == typeof( CSetupRM2[] ) )
             {
@@ -146,7 +146,7 @@ namespace Jalvanor.Setup.NBM
          // With no resolver, external DTDs and entities named in the file are not fetched.
          xmlDoc.XmlResolver = null;
          XmlNode           Node;
-         String            Test;
+         String            strValue;
          Version           FirmwareVersionX;
          ArrayList         Setups = new ArrayList( );
 
@@ -186,10 +186,10 @@ namespace Jalvanor.Setup.NBM
                return null;
             }
 
-            Test = Node.Value.Trim();
-            Test += ".0";
+            strValue = Node.Value.Trim();
+            strValue += ".0";
 
-            FirmwareVersionX = new Version( Test );
+            FirmwareVersionX = new Version( strValue );
 
             XmlNodeList nodes = xmlDoc.DocumentElement.SelectNodes( "./Setup" );
 
@@ -202,10 +202,10 @@ namespace Jalvanor.Setup.NBM
                // fewer entries than the file.
                if( Node != null )
                {
-                  Test = Node.Value.Trim();
+                  strValue = Node.Value.Trim();
                   // An unknown assignment name makes Enum.Parse throw, and then the whole load
                   // returns null.
-                  teNBM SetupAssignment = (teNBM)Enum.Parse( typeof( teNBM ), Test );
+                  teNBM SetupAssignment = (teNBM)Enum.Parse( typeof( teNBM ), strValue );
 
                   CSetup Setup;
                   if( strDeviceType == "NBM-550" )
