@@ -226,7 +226,7 @@ namespace Jalvanor.Setup.NBM
                   if( SetupAssignment == teNBM.csSetupFree )
                   {
                      Setup.SetupAssignment = teNBM.csSetupFree;
-                     Setup.LoadFromXML( N as XmlNode, FirmwareVersionX );
+                     Setup.LoadFromXML( N, FirmwareVersionX );
                   }
                   else
                   {
