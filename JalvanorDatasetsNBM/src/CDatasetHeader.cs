@@ -888,60 +888,60 @@ namespace Jalvanor.Datasets.NBM
 			// Any exception thrown by a subclass constructor, or a type code with no case, gives
 			// null. Callers must check the result for null. The reader may have advanced part way
 			// when this happens.
-			CDatasetHeader fReturn = null;
+			CDatasetHeader Header = null;
 			try
 			{
 				switch (DatasetType)
 				{
 					case teNBM.XYZ:
-						fReturn = new CDatasetHeaderXYZ(SourceStream);
+						Header = new CDatasetHeaderXYZ(SourceStream);
 						break;
                     case teNBM.NOR:
-                        fReturn = new CDatasetHeaderNOR(SourceStream);
+                        Header = new CDatasetHeaderNOR(SourceStream);
                         break;
                     case teNBM.HRM:
-                        fReturn = new CDatasetHeaderHST_RM2(SourceStream);
+                        Header = new CDatasetHeaderHST_RM2(SourceStream);
                         break;
                     case teNBM.MON:
-                        fReturn = new CDatasetHeaderMON(SourceStream);
+                        Header = new CDatasetHeaderMON(SourceStream);
                         break;
                     case teNBM.SPA:
-                        fReturn = new CDatasetHeaderSPA(SourceStream);
+                        Header = new CDatasetHeaderSPA(SourceStream);
                         break;
                     case teNBM.CON:
-                        fReturn = new CDatasetHeaderCON(SourceStream);
+                        Header = new CDatasetHeaderCON(SourceStream);
                         break;
                     case teNBM.TIM:
-                        fReturn = new CDatasetHeaderTIM(SourceStream);
+                        Header = new CDatasetHeaderTIM(SourceStream);
                         break;
                     case teNBM.LFM:
-                        fReturn = new CDatasetHeaderLFM(SourceStream);
+                        Header = new CDatasetHeaderLFM(SourceStream);
                         break;
                     case teNBM.LF3:
-                        fReturn = new CDatasetHeaderLF3(SourceStream);
+                        Header = new CDatasetHeaderLF3(SourceStream);
                         break;
                     case teNBM.LFS:
-                        fReturn = new CDatasetHeaderLFS(SourceStream);
+                        Header = new CDatasetHeaderLFS(SourceStream);
                         break;
                     case teNBM.LFP:
                         // LFP maps to CDatasetHeaderLFST, and HRM maps to CDatasetHeaderHST_RM2.
                         // The class name does not match the code in these two cases.
-                        fReturn = new CDatasetHeaderLFST(SourceStream);
+                        Header = new CDatasetHeaderLFST(SourceStream);
                         break;
                     case teNBM.LFT:
-                        fReturn = new CDatasetHeaderLFT(SourceStream);
+                        Header = new CDatasetHeaderLFT(SourceStream);
                         break;
                     case teNBM.WPH:
-                        fReturn = new CDatasetHeaderWPH(SourceStream);
+                        Header = new CDatasetHeaderWPH(SourceStream);
                         break;
                     case teNBM.WPV:
-                        fReturn = new CDatasetHeaderWPV(SourceStream);
+                        Header = new CDatasetHeaderWPV(SourceStream);
                         break;
 				}
 			}
 			catch{}
 
-			return fReturn;
+			return Header;
 		}
 
 		/// <summary>
