@@ -176,9 +176,8 @@ namespace Jalvanor.Datasets.NBM
             {
                 // The subclass list defines which fine types are valid. Any value not in the list
                 // throws before the field is changed.
-                teNBM[] tests = eAllowedDatasetFineTypes;
                 bool fAllowed = false;
-                foreach (teNBM t in tests)
+                foreach (teNBM t in eAllowedDatasetFineTypes)
                 {
                     if (value == t)
                         fAllowed = true;
@@ -952,8 +951,7 @@ namespace Jalvanor.Datasets.NBM
 		{
 			foreach (System.Reflection.FieldInfo memberInfo in typeof(CDatasetHeader).GetFields(System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance))
 			{
-                object memberValue = memberInfo.GetValue(Source);
-                memberInfo.SetValue(Destination, memberValue);
+                memberInfo.SetValue(Destination, memberInfo.GetValue(Source));
             }
             // The reflection copy also copied the event delegates, so Destination would raise
             // events to Source's subscribers. Clearing them afterwards leaves Destination with no

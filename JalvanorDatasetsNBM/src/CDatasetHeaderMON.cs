@@ -117,7 +117,6 @@ namespace Jalvanor.Datasets.NBM
 		{
 			// Dataset related MON specific member variables
 			// Read them in the same order as it is written in SerializeSpecialPart(BinaryWriter bw)
-			int		Version = this.Version;
 
 			// Explicit check for Version after updating CurrentVersion is necessary (see also base class)
 			m_nAvgTime = br.ReadInt32();
@@ -125,7 +124,7 @@ namespace Jalvanor.Datasets.NBM
 			m_rRssAct = br.ReadSingle();
 			// Version 1 streams have RssMin directly after RssAct. Reading two more floats here
 			// would shift every later value.
-			if (Version < 2)
+			if (this.Version < 2)
 			{
 				// Older streams carry no E or H values, so they default to zero.
 				m_rRssEAct = 0.0f;

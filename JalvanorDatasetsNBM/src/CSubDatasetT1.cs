@@ -89,9 +89,7 @@ namespace Jalvanor.Datasets.NBM
 
             m_rRssMax = br.ReadSingle();
 
-            string sValue;
-            sValue = br.ReadString();
-            m_eZeroingFlag = (teNBM)Enum.Parse(typeof(teNBM), sValue);
+            m_eZeroingFlag = (teNBM)Enum.Parse(typeof(teNBM), br.ReadString());
         }
     }
 }

@@ -160,10 +160,8 @@ namespace Jalvanor.Datasets.NBM
             m_rRssHAvg = br.ReadSingle();
             m_rRssHMax = br.ReadSingle();
 
-            string sValue;
-            sValue = br.ReadString();
             // Throws if the stored name is not a teNBM member.
-            m_eZeroingFlag = (teNBM)Enum.Parse(typeof(teNBM), sValue);
+            m_eZeroingFlag = (teNBM)Enum.Parse(typeof(teNBM), br.ReadString());
         }
     }
 }

@@ -58,9 +58,7 @@ namespace Jalvanor.Datasets.NBM
         protected override void DeserializeSpecialPart(BinaryReader br)
         {
             m_rRssMax = br.ReadSingle();
-            string sValue;
-            sValue = br.ReadString();
-            m_eSubOverdrivenMax = (teNBM)Enum.Parse(typeof(teNBM), sValue);
+            m_eSubOverdrivenMax = (teNBM)Enum.Parse(typeof(teNBM), br.ReadString());
         }
     }
 }
