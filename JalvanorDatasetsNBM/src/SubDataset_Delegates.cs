@@ -3,6 +3,6 @@ using System;
 
 namespace Jalvanor.Datasets.NBM
 {
-    // A delegate type for CDataset Notification
+    // A delegate type for the CDatasetHeader Temp value notifications
     public delegate void TempValueChangedDelegate(EventArgs e);
 }
