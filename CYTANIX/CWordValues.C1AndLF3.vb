@@ -24,7 +24,7 @@ Partial Class CWordValues
 
         ' Starts as Nothing and is handed both to the value-string helper and to the column
         ' writer.
-        Dim encasingUnderCondition()() As Byte = Nothing
+        Dim SignalStatus()() As Byte = Nothing
 
         ' The dataset header must be a CDatasetHeaderCON, or CType throws an InvalidCastException.
         Dim DeviceHeader As CDatasetHeaderCON = CType(Dataset.DatasetHeader, CDatasetHeaderCON)
@@ -38,7 +38,7 @@ Partial Class CWordValues
         Dim isRanged As Boolean = (DeviceHeader.StoreRange = teNBM.CConstStoreMode_Range)
 
         Dim ColumnCaptions() As String = CValuesHelpers.GetColumnCaptionStringsC1(DeviceHeader, isRanged, withGPSDatasets)
-        Dim ColumnValues()() As String = CValuesHelpers.GetColumnValueStringsC1(DeviceHeader, Dataset.SubDatasets, isRanged, encasingUnderCondition, withGPSDatasets)
+        Dim ColumnValues()() As String = CValuesHelpers.GetColumnValueStringsC1(DeviceHeader, Dataset.SubDatasets, isRanged, SignalStatus, withGPSDatasets)
 
         '------------------------------------
         'query: paragraph count as new starting point
@@ -126,11 +126,11 @@ Partial Class CWordValues
         If withGPSDatasets Then
             ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptions, ColumnValues, _
                                           True, DeviceHeader.HasValidGPSAltitude, _
-                                          Dataset.CountSubDataset, encasingUnderCondition, 2)
+                                          Dataset.CountSubDataset, SignalStatus, 2)
         Else
             ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptions, ColumnValues, _
                                           False, False, _
-                                          Dataset.CountSubDataset, encasingUnderCondition, 2)
+                                          Dataset.CountSubDataset, SignalStatus, 2)
         End If
     End Sub
 #End Region
@@ -142,12 +142,12 @@ Partial Class CWordValues
     ''' label or GPS columns. The header must be a CDatasetHeaderLF3.
     ''' </summary>
     Private Sub ValuesLF3(ByRef Dataset As CDataset, ByRef objApp As Object, ByRef objDoc As Object)
-        Dim encasingUnderCondition()() As Byte = Nothing
+        Dim SignalStatus()() As Byte = Nothing
 
         Dim DeviceHeader As CDatasetHeaderLF3 = CType(Dataset.DatasetHeader, CDatasetHeaderLF3)
 
         Dim ColumnCaptions() As String = CValuesHelpers.GetColumnCaptionStringsLF3(DeviceHeader)
-        Dim ColumnValues()() As String = CValuesHelpers.GetColumnValueStringsLF3(DeviceHeader, encasingUnderCondition)
+        Dim ColumnValues()() As String = CValuesHelpers.GetColumnValueStringsLF3(DeviceHeader, SignalStatus)
         '------------------------------------
         'query: paragraph count as new starting point
         Dim iParagraphIndex As Integer = objDoc.Paragraphs.Count
@@ -180,7 +180,7 @@ Partial Class CWordValues
         'Werte einfügen
         ColumnCaptionsHelper(objDoc, ColumnCaptions, False, False)
         ' Captions and values are written by separate helpers and use the tab stops set above.
-        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, encasingUnderCondition, 1)
+        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, SignalStatus, 1)
     End Sub
 #End Region
 

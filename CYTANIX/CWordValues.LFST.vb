@@ -9,14 +9,14 @@ Partial Class CWordValues
 
         Dim DataHeader As CDatasetHeaderLFST = CType(Dataset.DatasetHeader, CDatasetHeaderLFST)
         Dim withOverLoads As Boolean = False
-        Dim byts As Byte()() = Nothing
+        Dim SignalStatus As Byte()() = Nothing
         Dim TabPosition As Single
 
         'Caption
         Dim ArrColumnCaption As String() = CValuesHelpers.GetColumnCaptionStringsLFST(DataHeader, withOverLoads)
 
         'Value
-        Dim ArrColumnValue As String()() = CValuesHelpers.GetColumnValueStringsLFST(DataHeader, Dataset.SubDatasets, byts, withOverLoads)
+        Dim ArrColumnValue As String()() = CValuesHelpers.GetColumnValueStringsLFST(DataHeader, Dataset.SubDatasets, SignalStatus, withOverLoads)
 
         'Einfügepunkt finden
         Dim CaptionPosition As Integer = CType(objDoc.Paragraphs.Count, Integer)
@@ -96,9 +96,9 @@ Partial Class CWordValues
         '---------------
 
         If withOverLoads Then
-            ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, True, DataHeader.HasValidGPSAltitude, Dataset.CountSubDataset, byts, 3)
+            ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, True, DataHeader.HasValidGPSAltitude, Dataset.CountSubDataset, SignalStatus, 3)
         Else
-            ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, False, False, Dataset.CountSubDataset, byts, 3)
+            ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, False, False, Dataset.CountSubDataset, SignalStatus, 3)
         End If
 
     End Sub

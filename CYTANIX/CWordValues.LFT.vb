@@ -13,7 +13,7 @@ Partial Friend Class CWordValues
     Private Sub ValuesLFT(ByRef Dataset As Jalvanor.Datasets.NBM.CDataset, ByRef objApp As Object, ByRef objDoc As Object)
         Dim arrArrColumnCaptionStringsValues() As String  ' bezeichnung der Spalten 
         Dim arrRowValues()() As String ' für jeden Messwert ein Feld für alle Werte 
-        Dim arrArrPictures()() As Byte = Nothing
+        Dim arrArrSignalStatus()() As Byte = Nothing
         Dim intParagraphIndex As Integer
         Dim fGPSSubDatasetExists As Boolean
         Dim datasetheaderLFT As Jalvanor.Datasets.NBM.CDatasetHeaderLFT
@@ -26,7 +26,7 @@ Partial Friend Class CWordValues
 
 
         arrArrColumnCaptionStringsValues = CValuesHelpers.GetColumnCaptionStringsLFT(datasetheaderLFT, fGPSSubDatasetExists)
-        arrRowValues = CValuesHelpers.GetColumnValueStringsLFT(datasetheaderLFT, Dataset.SubDatasets, arrArrPictures, fGPSSubDatasetExists)
+        arrRowValues = CValuesHelpers.GetColumnValueStringsLFT(datasetheaderLFT, Dataset.SubDatasets, arrArrSignalStatus, fGPSSubDatasetExists)
 
         ' Start at the last paragraph so everything is appended at the end of the document.
         intParagraphIndex = CInt(objDoc.Paragraphs.Count)
@@ -106,11 +106,11 @@ Partial Friend Class CWordValues
         If fGPSSubDatasetExists Then
             ' für jede Zeile ein Feld besetzen 
             ColumnValuesHelperWithCaption(objApp, objDoc, arrArrColumnCaptionStringsValues, arrRowValues,
-                                          True, datasetheaderLFT.HasValidGPSAltitude, Dataset.CountSubDataset, arrArrPictures, 2)
+                                          True, datasetheaderLFT.HasValidGPSAltitude, Dataset.CountSubDataset, arrArrSignalStatus, 2)
         Else
             ' für jede Zeile ein Feld besetzen 
             ColumnValuesHelperWithCaption(objApp, objDoc, arrArrColumnCaptionStringsValues, arrRowValues,
-                                          False, False, Dataset.CountSubDataset, arrArrPictures, 2)
+                                          False, False, Dataset.CountSubDataset, arrArrSignalStatus, 2)
         End If
     End Sub
 

@@ -17,7 +17,7 @@ Partial Friend Class CWordValues
     Dim sColumnCaption() As String
     Dim sColumnCaptionTable() As String
     Dim sColumnValue()() As String
-    Dim btmp()() As Byte = Nothing
+    Dim bSignalStatus()() As Byte = Nothing
     Dim sColumnValueTable()() As String
     Dim bLevelsTable()() As Byte
     Dim hilf As Integer
@@ -31,7 +31,7 @@ Partial Friend Class CWordValues
     ' more than one sub-dataset.
     bNeedsSubDatasets = (CApplicationSettings.GPSDataSubDatasetsVisible And Header.HasGPS) And Dataset.SubDatasets.Count > 1
     sColumnCaption = CValuesHelpers.GetColumnCaptionStringsS1(Header, bNeedsSubDatasets)
-    sColumnValue = CValuesHelpers.GetColumnValueStringsS1(Header, Dataset.SubDatasets, btmp, bNeedsSubDatasets)
+    sColumnValue = CValuesHelpers.GetColumnValueStringsS1(Header, Dataset.SubDatasets, bSignalStatus, bNeedsSubDatasets)
     If sColumnValue.Length = 1 Then
       sTableCaption = CValuesHelpers.GetTableCaptionS1_1(False)
     Else
@@ -71,7 +71,7 @@ Partial Friend Class CWordValues
     End With
 
     ' The first table holds only the first three values of row 0 and one level byte, so row 0
-    ' needs at least three values and btmp a row 0.
+    ' needs at least three values and bSignalStatus a row 0.
     ReDim sColumnCaptionTable(2)
     ReDim sColumnValueTable(0)
     ReDim sColumnValueTable(0)(2)
@@ -81,7 +81,7 @@ Partial Friend Class CWordValues
     Next hilf
     ReDim bLevelsTable(0)
     ReDim bLevelsTable(0)(0)
-    bLevelsTable(0)(0) = btmp(0)(0)
+    bLevelsTable(0)(0) = bSignalStatus(0)(0)
 
     ColumnCaptionsHelper(objDoc, sColumnCaptionTable, False, False)
     ColumnValuesHelper(objDoc, sColumnValueTable, False, False, 1, bLevelsTable, 2)
@@ -101,12 +101,12 @@ Partial Friend Class CWordValues
           sColumnValueTable(hilf)(j) = sColumnValue(hilf + 1)(j)
         Next j
       Next hilf
-      CountColumns = btmp(1).Length - 1
-      ReDim bLevelsTable(btmp.Length - 1 - 1)
+      CountColumns = bSignalStatus(1).Length - 1
+      ReDim bLevelsTable(bSignalStatus.Length - 1 - 1)
       For hilf = 0 To bLevelsTable.Length - 1
         ReDim bLevelsTable(hilf)(CountColumns)
         For j = 0 To CountColumns
-          bLevelsTable(hilf)(j) = btmp(hilf + 1)(j)
+          bLevelsTable(hilf)(j) = bSignalStatus(hilf + 1)(j)
         Next j
       Next hilf
       sTableCaption = CValuesHelpers.GetTableCaptionS1_2()

@@ -8,7 +8,7 @@ Partial Friend Class CWordValues
     Private Sub ValuesT1(ByRef Dataset As CDataset, ByRef objApp As Object, ByRef objDoc As Object)
         Dim ColumnCaptionStrings() As String
         Dim ColumnValueStrings()() As String
-        Dim ColumnUnitStrings()() As Byte = Nothing
+        Dim ColumnSignalStatus()() As Byte = Nothing
         Dim myParagIndex As Integer
         Dim tempGPSData As Boolean
         Dim tempGraphResultsDisplay As Boolean
@@ -19,7 +19,7 @@ Partial Friend Class CWordValues
         tempGraphResultsDisplay = DatasetHeaderTIM.TempGraphResultsDisplay = teNBM.Logging_RMS_Values
 
         ColumnCaptionStrings = CValuesHelpers.GetColumnCaptionStringsT1(DatasetHeaderTIM, tempGPSData)
-        ColumnValueStrings = CValuesHelpers.GetColumnValueStringsT1(DatasetHeaderTIM, Dataset.SubDatasets, ColumnUnitStrings, tempGPSData)
+        ColumnValueStrings = CValuesHelpers.GetColumnValueStringsT1(DatasetHeaderTIM, Dataset.SubDatasets, ColumnSignalStatus, tempGPSData)
 
         '.. key, label, tablecaption
         myParagIndex = objDoc.Paragraphs.Count
@@ -93,9 +93,9 @@ Partial Friend Class CWordValues
         ' The GPS and altitude flags must match the conditions used for the tab stops above,
         ' or the columns will not line up with the tab stops.
         If tempGPSData Then
-            ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionStrings, ColumnValueStrings, True, DatasetHeaderTIM.HasValidGPSAltitude, Dataset.CountSubDataset, ColumnUnitStrings, 3)
+            ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionStrings, ColumnValueStrings, True, DatasetHeaderTIM.HasValidGPSAltitude, Dataset.CountSubDataset, ColumnSignalStatus, 3)
         Else
-            ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionStrings, ColumnValueStrings, False, False, Dataset.CountSubDataset, ColumnUnitStrings, 3)
+            ColumnValuesHelperWithCaption(objApp, objDoc, ColumnCaptionStrings, ColumnValueStrings, False, False, Dataset.CountSubDataset, ColumnSignalStatus, 3)
         End If
 
     End Sub

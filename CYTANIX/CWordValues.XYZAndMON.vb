@@ -20,14 +20,14 @@ Partial Friend Class CWordValues
 
         Dim ColumnCaptions() As String
         Dim ColumnValues()() As String
-        Dim DataTypes()() As Byte = Nothing
+        Dim SignalStatus()() As Byte = Nothing
 
 
         ' CType throws InvalidCastException when the header is not a CDatasetHeaderXYZ, so only
         ' XYZ datasets may reach this method.
         With CType(Dataset.DatasetHeader, CDatasetHeaderXYZ)
             ColumnCaptions = CValuesHelpers.GetColumnCaptionStringsXYZ(CType(Dataset.DatasetHeader, CDatasetHeaderXYZ))
-            ColumnValues = CValuesHelpers.GetColumnValueStringsXYZ(CType(Dataset.DatasetHeader, CDatasetHeaderXYZ), DataTypes)
+            ColumnValues = CValuesHelpers.GetColumnValueStringsXYZ(CType(Dataset.DatasetHeader, CDatasetHeaderXYZ), SignalStatus)
 
         End With
 
@@ -56,7 +56,7 @@ Partial Friend Class CWordValues
 
         ColumnCaptionsHelper(objDoc, ColumnCaptions, False, False)
 
-        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, DataTypes, 1)
+        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, SignalStatus, 1)
     End Sub
 
     ''' <summary>
@@ -67,12 +67,12 @@ Partial Friend Class CWordValues
 
         Dim ColumnCaptions() As String
         Dim ColumnValues()() As String
-        Dim DataTypesMON()() As Byte = Nothing
+        Dim SignalStatusMON()() As Byte = Nothing
 
         ' The cast throws unless the header is a CDatasetHeaderMON.
         With CType(Dataset.DatasetHeader, CDatasetHeaderMON)
             ColumnCaptions = CValuesHelpers.GetColumnCaptionStringsMON()
-            ColumnValues = CValuesHelpers.GetColumnValueStringsMON(CType(Dataset.DatasetHeader, CDatasetHeaderMON), DataTypesMON)
+            ColumnValues = CValuesHelpers.GetColumnValueStringsMON(CType(Dataset.DatasetHeader, CDatasetHeaderMON), SignalStatusMON)
         End With
 
         Dim m As Integer
@@ -95,7 +95,7 @@ Partial Friend Class CWordValues
 
         ColumnCaptionsHelper(objDoc, ColumnCaptions, False, False)
 
-        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, DataTypesMON, 1)
+        ColumnValuesHelper(objDoc, ColumnValues, False, False, Dataset.CountSubDataset, SignalStatusMON, 1)
     End Sub
 
 #End Region
