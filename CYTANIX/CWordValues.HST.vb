@@ -3,7 +3,7 @@ Imports CJalvanorDictionary
 Imports NBMAlarmLevels = Jalvanor.Constants.NBM.AlarmLevels
 Imports NBMFieldAntenna = Jalvanor.Constants.NBM.FieldAntenna
 Imports NBMOperatingMode = Jalvanor.Constants.NBM.OperatingMode
-Imports NBMFieldResultScan1D = Jalvanor.Constants.NBM.teNBM
+Imports teNBM = Jalvanor.Constants.NBM.teNBM
 Imports NBMWord = Jalvanor.Constants.Word
 Imports NBMWordBookmarks = Jalvanor.Constants.Word.Bookmarks
 Imports NBMScanSignal = Jalvanor.Constants.NBM.ScanSignal
@@ -28,7 +28,7 @@ Partial Friend Class CWordValues
         ' GPS columns appear only when the setting is on and the header has GPS. VB's And
         ' evaluates both sides.
         Dim bGPSSubdatasets = CApplicationSettings.GPSDataSubDatasetsVisible And DatasetHeader.HasGPS
-        Dim bDrawFIeldStrength = (DatasetHeader.TempGraphResultsDisplay = NBMFieldResultScan1D.Logging_RMS_Values)
+        Dim bDrawFIeldStrength = (DatasetHeader.TempGraphResultsDisplay = teNBM.Logging_RMS_Values)
         Dim arrColumnsCaptions = CValuesHelpers.GetColumnCaptionStringsHST(DatasetHeader, bGPSSubdatasets)
         Dim arrColumnsValues = CValuesHelpers.GetColumnValueStringsHST(DatasetHeader, Dataset.SubDatasets, arrColumnsMarks, bGPSSubdatasets)
         Dim CurrentParagraph As Integer = objDoc.Paragraphs.Count

@@ -8,15 +8,15 @@ Partial Class CWordValues
     Private Sub ValuesLFST(ByRef Dataset As CDataset, ByRef objApp As Object, ByRef objDoc As Object)
 
         Dim DataHeader As CDatasetHeaderLFST = CType(Dataset.DatasetHeader, CDatasetHeaderLFST)
-        Dim withOverLoads As Boolean = False
+        Dim withGPSDatasets As Boolean = False
         Dim SignalStatus As Byte()() = Nothing
         Dim TabPosition As Single
 
         'Caption
-        Dim ArrColumnCaption As String() = CValuesHelpers.GetColumnCaptionStringsLFST(DataHeader, withOverLoads)
+        Dim ArrColumnCaption As String() = CValuesHelpers.GetColumnCaptionStringsLFST(DataHeader, withGPSDatasets)
 
         'Value
-        Dim ArrColumnValue As String()() = CValuesHelpers.GetColumnValueStringsLFST(DataHeader, Dataset.SubDatasets, SignalStatus, withOverLoads)
+        Dim ArrColumnValue As String()() = CValuesHelpers.GetColumnValueStringsLFST(DataHeader, Dataset.SubDatasets, SignalStatus, withGPSDatasets)
 
         'Einfügepunkt finden
         Dim CaptionPosition As Integer = CType(objDoc.Paragraphs.Count, Integer)
@@ -78,13 +78,13 @@ Partial Class CWordValues
             TabPosition = TabPosition + objApp.CentimetersToPoints(3.1)
             .TabStops.Add(Position:=TabPosition, Alignment:=2)
 
-            If withOverLoads Then
+            If withGPSDatasets Then
 
                 TabPosition = TabPosition + objApp.CentimetersToPoints(2.5)
                 .TabStops.Add(Position:=TabPosition, Alignment:=2)
                 TabPosition = TabPosition + objApp.CentimetersToPoints(2.5)
                 .TabStops.Add(Position:=TabPosition, Alignment:=2)
-                ' The altitude tab stop is only added with overload columns, matching the flags
+                ' The altitude tab stop is only added with GPS columns, matching the flags
                 ' passed below.
                 If DataHeader.HasValidGPSAltitude Then
                     TabPosition = TabPosition + objApp.CentimetersToPoints(2.5)
@@ -95,7 +95,7 @@ Partial Class CWordValues
         End With
         '---------------
 
-        If withOverLoads Then
+        If withGPSDatasets Then
             ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, True, DataHeader.HasValidGPSAltitude, Dataset.CountSubDataset, SignalStatus, 3)
         Else
             ColumnValuesHelperWithCaption(objApp, objDoc, ArrColumnCaption, ArrColumnValue, False, False, Dataset.CountSubDataset, SignalStatus, 3)
