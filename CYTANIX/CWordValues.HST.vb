@@ -28,7 +28,7 @@ Partial Friend Class CWordValues
         ' GPS columns appear only when the setting is on and the header has GPS. VB's And
         ' evaluates both sides.
         Dim bGPSSubdatasets = CApplicationSettings.GPSDataSubDatasetsVisible And DatasetHeader.HasGPS
-        Dim bDrawFIeldStrength = (DatasetHeader.TempGraphResultsDisplay = teNBM.Logging_RMS_Values)
+        Dim bDrawFieldStrength = (DatasetHeader.TempGraphResultsDisplay = teNBM.Logging_RMS_Values)
         Dim arrColumnsCaptions = CValuesHelpers.GetColumnCaptionStringsHST(DatasetHeader, bGPSSubdatasets)
         Dim arrColumnsValues = CValuesHelpers.GetColumnValueStringsHST(DatasetHeader, Dataset.SubDatasets, arrColumnsMarks, bGPSSubdatasets)
         Dim CurrentParagraph As Integer = objDoc.Paragraphs.Count
@@ -65,7 +65,7 @@ Partial Friend Class CWordValues
             Position += objApp.CentimetersToPoints(4.2)
             .TabStops.Add(Position:=Position, Alignment:=1)
             ' The tab count must match the columns the helpers produce.
-            If bDrawFIeldStrength Then
+            If bDrawFieldStrength Then
                 Position += objApp.CentimetersToPoints(4.0)
                 .TabStops.Add(Position:=Position, Alignment:=2)
             Else
