@@ -102,8 +102,7 @@ Partial Friend Class CWordValues
         objDoc.Paragraphs(ParaIndex).Range.Font.Bold = True
         If DatasetHeader.TempZoomed Then
             With objDoc.Paragraphs(ParaIndex).Range
-                ' Word colours are BGR, so 255 is red.
-                .Font.Color = 255
+                .Font.Color = Word.WdColor.wdColorRed
                 .InsertAfter(CDictionary.GetDictionaryEntry("labelDSZoomed"))
                 .InsertParagraphAfter()
             End With
@@ -112,8 +111,7 @@ Partial Friend Class CWordValues
             ParaIndex += 1
         End If
         With objDoc.Paragraphs(ParaIndex).Range
-            ' 10066329 is 0x999999, which is grey as a Word BGR colour.
-            .Font.Color = 10066329
+            .Font.Color = Word.WdColor.wdColorGray40
             .InsertAfter(CValuesHelpers.GetTableCaptionLFS(DatasetHeader, Dataset.SubDatasets.Count))
             .InsertParagraphAfter()
             ' The second paragraph mark leaves an empty line between the caption and the
@@ -125,9 +123,8 @@ Partial Friend Class CWordValues
         ' stops must go on the new last, empty paragraph, where the table is written.
         ParaIndex = objDoc.Paragraphs.Count()
         With objDoc.Paragraphs(ParaIndex).Range.Font
-            ' -16777216 is wdColorAutomatic, so the table text drops the grey of the caption
-            ' and the red of the zoomed note.
-            .Color = -16777216
+            ' The table text drops the grey of the caption and the red of the zoomed note.
+            .Color = Word.WdColor.wdColorAutomatic
             .Bold = True
         End With
         With objDoc.Paragraphs(ParaIndex).Range.ParagraphFormat
