@@ -723,7 +723,7 @@ namespace Jalvanor.CYTANIX
             // Adds the remaining entries to the same instance. It has to run after
             // DefaultDictionary is created above, and its keys have to be unique across both
             // methods.
-            CreateDefaultDictionary1();
+            CreateDefaultDictionaryLiveMeas();
 
             DefaultDictionary.Add(teNBM.EHP_SPECTRUM.ToString(), "EHP_Spectrum");
             DefaultDictionary.Add(teNBM.EHP_STANDARD.ToString(), "EHP_Standard");
@@ -839,7 +839,7 @@ namespace Jalvanor.CYTANIX
         /// Second part of the default table, called only from CreateDefaultDictionary after the
         /// dictionary exists. A key that repeats one from the first part makes Add throw.
         /// </summary>
-        private static void CreateDefaultDictionary1()
+        private static void CreateDefaultDictionaryLiveMeas()
         {      
             DefaultDictionary.Add("labelStartDate", "Start Date");
             // The key mentions both time and frequency, but the default text names only time;

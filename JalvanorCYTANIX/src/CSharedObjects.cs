@@ -1237,11 +1237,11 @@ namespace Jalvanor.CYTANIX
                 // DMS works on the magnitude and shows the sign only through the N/S or E/W letter
                 // added below. Example: 48.1234 gives 48°, then 0.1234 * 60 = 7.404 gives 7', then
                 // 0.404 * 60 = 24.24 gives "24.2''", so the result is "48°7'24.2'' N".
-                double Abssolute = Math.Abs(Value);
-                double tmpValue = Math.Floor(Abssolute);
+                double Absolute = Math.Abs(Value);
+                double tmpValue = Math.Floor(Absolute);
                 RetValue = tmpValue.ToString("0", NumberFormatInfo) + "°";
 
-                tmpValue = 60 * (Abssolute - tmpValue);
+                tmpValue = 60 * (Absolute - tmpValue);
                 double Dezimal = Math.Floor(tmpValue);
                 RetValue += Dezimal.ToString("0", NumberFormatInfo) + "'";
 

@@ -661,7 +661,7 @@ namespace Jalvanor.CYTANIX
         /// order as the value rows. The post-average view uses one flag. The E/H view uses eight
         /// flags, one per value column after the date. The OVL slots (0 and 4) are never set.
         /// </summary>
-        public static string[][] GetColumnValueStringsHST(CDatasetHeaderHST_RM2 dshHST, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
+        public static string[][] GetColumnValueStringsHST(CDatasetHeaderHST_RM2 dshHST, List<CSubDataset> SubDatasets, out byte[][] SignalStatus, bool GPSDataVisible)
         {
             bool eProbe;
             double limitVal;
@@ -728,7 +728,7 @@ namespace Jalvanor.CYTANIX
                     statusList.Add(bytes);
                 }
             }
-            SignalStauts = statusList.ToArray();
+            SignalStatus = statusList.ToArray();
             return GetColumnValueStringsHST(dshHST, SubDatasets, GPSDataVisible);
         }
 
@@ -1979,7 +1979,7 @@ namespace Jalvanor.CYTANIX
         /// FirstValidBinOfSpectrum - 1 as the value rows do. Each bin's spectrum value is checked
         /// against the per-unit limit in the stored unit.
         /// </summary>
-        public static string[][] GetColumnValueStringsLFS(CDatasetHeaderLFS dshLFS, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
+        public static string[][] GetColumnValueStringsLFS(CDatasetHeaderLFS dshLFS, List<CSubDataset> SubDatasets, out byte[][] SignalStatus, bool GPSDataVisible)
         {
             int nsds = SubDatasets.Count;
             CSubDatasetLFS subds;
@@ -1998,7 +1998,7 @@ namespace Jalvanor.CYTANIX
                     statusList.Add(bytes);
                 }
             }
-            SignalStauts = statusList.ToArray();
+            SignalStatus = statusList.ToArray();
             return GetColumnValueStringsLFS(dshLFS, SubDatasets, GPSDataVisible);
         }
 
@@ -2179,7 +2179,7 @@ namespace Jalvanor.CYTANIX
         /// One single-flag status array per bin in the zoom range, starting at bin
         /// FirstValidBinOfSpectrum - 1 as the value rows do, checked against the per-unit limit.
         /// </summary>
-        public static string[][] GetColumnValueStringsLFST(CDatasetHeaderLFST dshLFST, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
+        public static string[][] GetColumnValueStringsLFST(CDatasetHeaderLFST dshLFST, List<CSubDataset> SubDatasets, out byte[][] SignalStatus, bool GPSDataVisible)
         {
             int nsds = SubDatasets.Count;
             CSubDatasetLFST subds;
@@ -2198,7 +2198,7 @@ namespace Jalvanor.CYTANIX
                     statusList.Add(bytes);
                 }
             }
-            SignalStauts = statusList.ToArray();
+            SignalStatus = statusList.ToArray();
             return GetColumnValueStringsLFST(dshLFST, SubDatasets, GPSDataVisible);
         }
 
@@ -2368,7 +2368,7 @@ namespace Jalvanor.CYTANIX
         /// One single-flag status array per timer row in the zoom range. Each row checks the series
         /// that is being displayed: post-average RMS, post-average mean, or the raw RSS.
         /// </summary>
-        public static string[][] GetColumnValueStringsLFT(CDatasetHeaderLFT dshLFT, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
+        public static string[][] GetColumnValueStringsLFT(CDatasetHeaderLFT dshLFT, List<CSubDataset> SubDatasets, out byte[][] SignalStatus, bool GPSDataVisible)
         {
             bool isPostAvgRms = dshLFT.TempGraphResultsDisplay == teNBM.LFT_PostAvg_RMS;
             bool isPostAvgMean = dshLFT.TempGraphResultsDisplay == teNBM.LFT_PostAvg_Mean;
@@ -2400,7 +2400,7 @@ namespace Jalvanor.CYTANIX
                     statusList.Add(bytes);
                 }
             }
-            SignalStauts = statusList.ToArray();
+            SignalStatus = statusList.ToArray();
             return GetColumnValueStringsLFT(dshLFT, SubDatasets, GPSDataVisible);
         }
 
@@ -2608,7 +2608,7 @@ namespace Jalvanor.CYTANIX
         /// One single-flag status array per row in the zoom range. The row's maximum is checked
         /// against the per-unit limit.
         /// </summary>
-        public static string[][] GetColumnValueStringsWPH(CDatasetHeaderWPH dshWPH, List<CSubDataset> SubDatasets, out byte[][] SignalStauts, bool GPSDataVisible)
+        public static string[][] GetColumnValueStringsWPH(CDatasetHeaderWPH dshWPH, List<CSubDataset> SubDatasets, out byte[][] SignalStatus, bool GPSDataVisible)
         {
             int nsds = SubDatasets.Count;
             double hstSecs;
@@ -2627,7 +2627,7 @@ namespace Jalvanor.CYTANIX
                     statusList.Add(bytes);
                 }
             }
-            SignalStauts = statusList.ToArray();
+            SignalStatus = statusList.ToArray();
             return GetColumnValueStringsWPH(dshWPH, SubDatasets, GPSDataVisible);
         }
 

@@ -243,7 +243,7 @@ public class TaskViewContainerBase : System.Windows.Forms.UserControl
 			fHeight = GetPrintableArea(e.PageSettings).Height - e.PageSettings.Margins.Top - e.PageSettings.Margins.Bottom;
 		}
 		
-		float fScaleWidth, fScaleHeigt;
+		float fScaleWidth, fScaleHeight;
 		float fScale = 1.0F;
 		// Scale only shrinks, never enlarges, and the smaller factor keeps the aspect ratio. An
 		// 823 x 531 image on a 700 x 1000 area gives 700 / 823 ≈ 0.85.
@@ -252,13 +252,13 @@ public class TaskViewContainerBase : System.Windows.Forms.UserControl
 		else 
 			fScaleWidth = 1.0F;
 		if (fHeightOriginal > fHeight)
-			fScaleHeigt = fHeight / fHeightOriginal;
+			fScaleHeight = fHeight / fHeightOriginal;
 		else 
-			fScaleHeigt = 1.0F;
+			fScaleHeight = 1.0F;
 		
-		if (fScaleWidth < fScaleHeigt)
+		if (fScaleWidth < fScaleHeight)
 			fScale = fScaleWidth;
-		else fScale = fScaleHeigt;
+		else fScale = fScaleHeight;
 		 
 		e.Graphics.DrawImage(m_ImgPrintScreen, (float)e.PageSettings.Margins.Left, (float)e.PageSettings.Margins.Top, fWidthOriginal * fScale, fHeightOriginal * fScale);
 		e.HasMorePages = false;
