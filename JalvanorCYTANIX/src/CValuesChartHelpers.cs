@@ -43,13 +43,13 @@ namespace Jalvanor.CYTANIX
             // get a full end time.
             DateTime MeasEnd = new DateTime(dshCON.StoringDateTime.Year, dshCON.StoringDateTime.Month, dshCON.StoringDateTime.Day,
                                     dshCON.StopTime.Hour, dshCON.StopTime.Minute, dshCON.StopTime.Second);
-            TimeSpan ts = MeasEnd - (DateTime)dshCON.StoringDateTime;
+            TimeSpan ts = MeasEnd - dshCON.StoringDateTime;
             // A negative span means the stop time is earlier in the day than the start, so the end
             // is taken to be on the next day. This assumes the run lasted less than 24 h.
             if (ts.TotalMinutes < 0)
             {
                 MeasEnd = MeasEnd.AddDays(1); // Measurement exeeded midnight
-                ts = MeasEnd - (DateTime)dshCON.StoringDateTime;
+                ts = MeasEnd - dshCON.StoringDateTime;
             }
             return ((float)ts.TotalSeconds) + 3.0F; // 3 seconds margin to contain end-of-measurement point
         }
@@ -141,7 +141,7 @@ namespace Jalvanor.CYTANIX
             else if (dsh.DatasetType == teNBM.HRM)
             {
                 CDatasetHeaderHST_RM2 dshHST = (CDatasetHeaderHST_RM2)dsh;
-                dshHST.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes((double)dshHST.Interval);
+                dshHST.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes(dshHST.Interval);
                 dshHST.TempPostAvgTime = dshHST.TempValidPostAvgTimes[0];
             }
             else if (dsh.DatasetType == teNBM.LFT)
@@ -162,8 +162,8 @@ namespace Jalvanor.CYTANIX
             }
             else
             {
-                dsh.TempYMin = (float)dsh.ProbeEminA;
-                dsh.TempYMax = (float)dsh.ProbeEmaxA;
+                dsh.TempYMin = dsh.ProbeEminA;
+                dsh.TempYMax = dsh.ProbeEmaxA;
                 // When the probe range is missing or inverted, the Y range is widened to two
                 // decades above the minimum.
                 if (dsh.TempYMax <= dsh.TempYMin)
@@ -397,9 +397,9 @@ namespace Jalvanor.CYTANIX
             int DataCount = SubDatasets.Count;
             double[] resultsPostAvgE = new double[DataCount];
             bool isShapedProbe = dshTIM.IsShapedProbe;
-            // Integer division, e.g. 45 / 10 gives a window of 4 samples. A TimerInterval that
-            // casts to 0 throws a division by zero here.
-            int windowSize = dshTIM.TempPostAvgTime / (int)dshTIM.TimerInterval;
+            // Integer division, e.g. 45 / 10 gives a window of 4 samples. A TimerInterval of 0
+            // throws a division by zero here.
+            int windowSize = dshTIM.TempPostAvgTime / dshTIM.TimerInterval;
             int oldestIndex = -windowSize;
             int valueCount = 0;
             double sum = 0.0;
@@ -432,9 +432,9 @@ namespace Jalvanor.CYTANIX
         {
             int DataCount = SubDatasets.Count;
             double[] resultsPostAvg = new double[DataCount];
-            // Integer division of the RMS averaging time by the interval. A TimerInterval below 1
-            // casts to 0 and throws.
-            int windowSize = dshLFT.TempPostAvgRmsTime / (int)dshLFT.TimerInterval;
+            // Integer division of the RMS averaging time by the interval. A TimerInterval of 0
+            // throws.
+            int windowSize = dshLFT.TempPostAvgRmsTime / dshLFT.TimerInterval;
             int oldestIndex = -windowSize;
             int valueCount = 0;
             int validCount = 0;
@@ -509,7 +509,7 @@ namespace Jalvanor.CYTANIX
             double[] resultsPost = new double[DataCount];
             // The mean window uses its own averaging time, separate from the RMS window, and is
             // divided in the same integer way.
-            int windowSize = dshLFT.TempPostAvgMeanTime / (int)dshLFT.TimerInterval;
+            int windowSize = dshLFT.TempPostAvgMeanTime / dshLFT.TimerInterval;
             int oldestIndex = -windowSize;
             int valueCount = 0;
             int validCount = 0;
@@ -611,14 +611,14 @@ namespace Jalvanor.CYTANIX
                 middle = newCount / 2;
                 // For an even count the median is the mean of the two middle values, e.g. sorted
                 // {1,2,4,8} gives 0.5*(2+4) = 3.
-                dshLFT.TempActMedianValue = 0.5 * (double)(results[middle - 1] + results[middle]);
+                dshLFT.TempActMedianValue = 0.5 * (results[middle - 1] + results[middle]);
             }
             else
             {
                 // For an odd count the median is the middle element, e.g. with 5 values middle is
                 // 3 and index 2 is used.
                 middle = (newCount + 1) / 2;
-                dshLFT.TempActMedianValue = (double)results[middle - 1];
+                dshLFT.TempActMedianValue = results[middle - 1];
             }
         }
     }
