@@ -79,7 +79,7 @@ namespace Jalvanor.CYTANIX
         private bool m_fTimerRunning;
         private CProbeDataRespRM2 m_CProbeDataResp;
         private double m_rdKorrFact;
-        private float m_rfExporsureFact;
+        private float m_rfExposureFact;
         private sFLOW_VALUE_INT m_sMeasData = new sFLOW_VALUE_INT();
         private CRingQueue<sFLOW_VALUE_CIB> m_ValCIBQueue = new CRingQueue<sFLOW_VALUE_CIB>(25);
         private sVALUE_CALC_RES m_sPreSum;
@@ -101,7 +101,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         public void SetProbeData(CProbeDataRespRM2 CProbeDataResp)
         {
-            CheckLockedMeas();
+            LockMeas();
             ResetAll();
             m_CProbeDataResp = CProbeDataResp;
             if (m_CProbeDataResp.IsShapedProbe)
@@ -109,18 +109,18 @@ namespace Jalvanor.CYTANIX
                 // Shaped probes report in percent of the reference level. Squaring the reference
                 // E-field gives a scale where the reference level maps to 100. Example: reference
                 // 10 gives a factor of 1.
-                m_rfExporsureFact = 100f / (m_CProbeDataResp.RefEFieldStrength * m_CProbeDataResp.RefEFieldStrength);
+                m_rfExposureFact = 100f / (m_CProbeDataResp.RefEFieldStrength * m_CProbeDataResp.RefEFieldStrength);
             }
             else
             {
-                m_rfExporsureFact = 1;
+                m_rfExposureFact = 1;
             }
             StartHistoryMeas();
-            ResetLocekdMeas();
+            UnlockMeas();
         }
         public void SetFreqCorr(teNBM eFreqCorr, double rdFreq)
         {
-            CheckLockedMeas();
+            LockMeas();
 
             m_rdKorrFact = 1;
             if (m_CProbeDataResp.ConnectionType != teNBM.NBM_POYNTING_VECTOR)
@@ -130,7 +130,7 @@ namespace Jalvanor.CYTANIX
                 StartHistoryMeas();
             }
             StartHistoryMeas();
-            ResetLocekdMeas();
+            UnlockMeas();
 
         }
         /// <summary>
@@ -197,7 +197,7 @@ namespace Jalvanor.CYTANIX
         {
             set
             {
-                CheckLockedMeas();
+                LockMeas();
                 m_nSampleRateLiveMeas_Hz = value;
                 double rdCycl = 1 / (double)m_nSampleRateLiveMeas_Hz;
                 m_rdCIBCyclusTime = rdCycl;
@@ -206,7 +206,7 @@ namespace Jalvanor.CYTANIX
                 m_nTimeStepForAvg = (int)(((double)m_nPRESUM_QUANTITY) * m_rdCIBCyclusTime);
                 m_nMaxAvgTime = m_nMAX_AVG_BUFFER_SIZE * m_nTimeStepForAvg;
                 SetSampleRate_ms = (int)(rdCycl * 1000);
-                ResetLocekdMeas();
+                UnlockMeas();
             }
         }
         private int SetSampleRate_ms
@@ -215,24 +215,24 @@ namespace Jalvanor.CYTANIX
         }
         public void Set_AvgTime(int nAvgSec)
         {
-            CheckLockedMeas();
+            LockMeas();
             InitAvg(nAvgSec);
-            ResetLocekdMeas();
+            UnlockMeas();
         }
         public void SetHistory_TimeScale(int nTimeScale)
         {
-            CheckLockedMeas();
+            LockMeas();
             // Splits the history time scale into 120 buffer slots. Each slot covers this many
             // samples. Example: 600 s at 1 Hz gives 5 samples per slot.
             m_History_Value.nIntervalCount = (nTimeScale * m_nSampleRateLiveMeas_Hz) / m_nMAX_HISTORY_BUFFER_SIZE;
             StartHistoryMeas();
-            ResetLocekdMeas();
+            UnlockMeas();
         }
         public void Set_ResultTyp(teNBM eResultTyp)
         {
-            CheckLockedMeas();
+            LockMeas();
             m_eResultTyp = eResultTyp;
-            ResetLocekdMeas();
+            UnlockMeas();
         }
         private void ResetAll()
         {
@@ -245,13 +245,13 @@ namespace Jalvanor.CYTANIX
         /// <summary>
         /// Waits until no other thread holds the lock, then claims it; the holding thread may claim
         /// it again, so an event handler may call the setters. Every caller must release it with
-        /// ResetLocekdMeas on all paths.
+        /// UnlockMeas on all paths.
         /// </summary>
-        private void CheckLockedMeas()
+        private void LockMeas()
         {
             System.Threading.Monitor.Enter(this);
         }
-        private void ResetLocekdMeas()
+        private void UnlockMeas()
         {
             System.Threading.Monitor.Exit(this);
         }
@@ -262,7 +262,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         public void GetMeasDataCIB(ref sFLOW_VALUE_CIB sFlowVal, bool bFirstMeas)
         {
-            CheckLockedMeas();
+            LockMeas();
             if (sFlowVal.eStopFlag == teNBM.NBM_TIMER_AUTO_STOP)
             {
                 m_fTimerRunning = false;
@@ -273,7 +273,7 @@ namespace Jalvanor.CYTANIX
                 {
                     ResetAll();
                 }
-                m_ValCIBQueue.EnqueueNoExecption(sFlowVal);
+                m_ValCIBQueue.EnqueueNoException(sFlowVal);
 
                 // With m_nDATA_PROCESS at 1, the queue is processed on every incoming sample.
                 m_nDataInd--;
@@ -283,7 +283,7 @@ namespace Jalvanor.CYTANIX
                     m_nDataInd = m_nDATA_PROCESS;
                 }
             }
-            ResetLocekdMeas();
+            UnlockMeas();
         }
         /// <summary>
         /// The order matters. Zeroing timing runs before the sample is used. TCS and history read
@@ -295,7 +295,7 @@ namespace Jalvanor.CYTANIX
             while (m_ValCIBQueue.Count > 0)
             {
                 sFLOW_VALUE_CIB sCIB_Results = m_ValCIBQueue.Dequeue();
-                CheckLockedMeas();
+                LockMeas();
                 m_fTimerRunning = sCIB_Results.fTimerRunning;
                 ZeroingCalc();
                 NewMeasDataCIB(sCIB_Results);
@@ -315,7 +315,7 @@ namespace Jalvanor.CYTANIX
                 }
 
 
-                ResetLocekdMeas();
+                UnlockMeas();
             }
         }
         private void OnMeasFlowNewTimerData()
@@ -511,7 +511,7 @@ namespace Jalvanor.CYTANIX
                     m_sAvgResults.nTProgress = m_sAvgResults.nTavg;
                 }
 
-                m_ValAvgQueue.EnqueueNoExecption(m_sPreSum);
+                m_ValAvgQueue.EnqueueNoException(m_sPreSum);
                 sVALUE_CALC_RES sRemovePreSum;
                 // While the window is not yet full, nothing is subtracted. After that, the oldest
                 // block leaves the sliding sum as each new one enters.
@@ -750,9 +750,9 @@ namespace Jalvanor.CYTANIX
             {
                 // Only RSS is written to the timer record. Poynting connections leave these fields
                 // at their defaults.
-                m_CSubT1.RssMin = (float)m_TCS_Value.sValMin.rdResultRSS * m_rfExporsureFact;
-                m_CSubT1.RssMax = (float)m_TCS_Value.sValMax.rdResultRSS * m_rfExporsureFact;
-                m_CSubT1.RssAvg = (float)m_TCS_Value.sValAvg.rdResultRSS * m_rfExporsureFact;
+                m_CSubT1.RssMin = (float)m_TCS_Value.sValMin.rdResultRSS * m_rfExposureFact;
+                m_CSubT1.RssMax = (float)m_TCS_Value.sValMax.rdResultRSS * m_rfExposureFact;
+                m_CSubT1.RssAvg = (float)m_TCS_Value.sValAvg.rdResultRSS * m_rfExposureFact;
             }
             // laufenden Interval zaehlen
             m_TCS_Value.nActSubInd++;
@@ -888,15 +888,15 @@ namespace Jalvanor.CYTANIX
                 {
                     // Selects the live value shown according to the result type. Unknown types
                     // show 0.
-                    case teNBM.NBM_LIVE_MEAS_RMS: m_sHST_DATA.rfRssRT = (float)(m_sMeasData.sSensorResults.rdResultRSS * m_rfExporsureFact); break;
-                    case teNBM.NBM_LIVE_MEAS_AVG: m_sHST_DATA.rfRssRT = (float)(m_sAvgResults.sAvg.rdResultRSS * m_rfExporsureFact); break;
-                    case teNBM.NBM_LIVE_MEAS_MAX: m_sHST_DATA.rfRssRT = (float)(m_sMeasData.sMax.rdResultRSS * m_rfExporsureFact); break;
-                    case teNBM.NBM_LIVE_MEAS_MAXAVG: m_sHST_DATA.rfRssRT = (float)(m_sAvgResults.sMaxAvg.rdResultRSS * m_rfExporsureFact); break;
+                    case teNBM.NBM_LIVE_MEAS_RMS: m_sHST_DATA.rfRssRT = (float)(m_sMeasData.sSensorResults.rdResultRSS * m_rfExposureFact); break;
+                    case teNBM.NBM_LIVE_MEAS_AVG: m_sHST_DATA.rfRssRT = (float)(m_sAvgResults.sAvg.rdResultRSS * m_rfExposureFact); break;
+                    case teNBM.NBM_LIVE_MEAS_MAX: m_sHST_DATA.rfRssRT = (float)(m_sMeasData.sMax.rdResultRSS * m_rfExposureFact); break;
+                    case teNBM.NBM_LIVE_MEAS_MAXAVG: m_sHST_DATA.rfRssRT = (float)(m_sAvgResults.sMaxAvg.rdResultRSS * m_rfExposureFact); break;
                     default: m_sHST_DATA.rfRssRT = (float)0; break;
                 }
 
                 // The live value is the larger of scaled E and scaled H.
-                m_sHST_DATA.rfRssAct = (float)(System.Math.Max((float)(m_sMeasData.sSensorResults.rdResultRSS_E * m_rfExporsureFact), (float)(m_sMeasData.sSensorResults.rdResultRSS_H * m_rfExporsureFact)));
+                m_sHST_DATA.rfRssAct = (float)(System.Math.Max((float)(m_sMeasData.sSensorResults.rdResultRSS_E * m_rfExposureFact), (float)(m_sMeasData.sSensorResults.rdResultRSS_H * m_rfExposureFact)));
                 m_sHST_DATA.nCurrentSegment = m_History_Value.nActIntervalCount;
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValMin.rdResultRSS " + m_History_Value.sValMin.rdResultRSS.ToString());
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValMax.rdResultRSS " + m_History_Value.sValMax.rdResultRSS.ToString());
@@ -908,12 +908,12 @@ namespace Jalvanor.CYTANIX
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValMax.rdResultRSS_H " + m_History_Value.sValMax.rdResultRSS_H.ToString());
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValAvg.rdResultRSS_H " + m_History_Value.sValAvg.rdResultRSS_H.ToString());
 
-                m_CSubHST_RM2.RssE_Min = (float)m_History_Value.sValMin.rdResultRSS_E * m_rfExporsureFact;
-                m_CSubHST_RM2.RssE_Max = (float)m_History_Value.sValMax.rdResultRSS_E * m_rfExporsureFact;
-                m_CSubHST_RM2.RssE_Avg = (float)m_History_Value.sValAvg.rdResultRSS_E * m_rfExporsureFact;
-                m_CSubHST_RM2.RssH_Min = (float)m_History_Value.sValMin.rdResultRSS_H * m_rfExporsureFact;
-                m_CSubHST_RM2.RssH_Max = (float)m_History_Value.sValMax.rdResultRSS_H * m_rfExporsureFact;
-                m_CSubHST_RM2.RssH_Avg = (float)m_History_Value.sValAvg.rdResultRSS_H * m_rfExporsureFact;
+                m_CSubHST_RM2.RssE_Min = (float)m_History_Value.sValMin.rdResultRSS_E * m_rfExposureFact;
+                m_CSubHST_RM2.RssE_Max = (float)m_History_Value.sValMax.rdResultRSS_E * m_rfExposureFact;
+                m_CSubHST_RM2.RssE_Avg = (float)m_History_Value.sValAvg.rdResultRSS_E * m_rfExposureFact;
+                m_CSubHST_RM2.RssH_Min = (float)m_History_Value.sValMin.rdResultRSS_H * m_rfExposureFact;
+                m_CSubHST_RM2.RssH_Max = (float)m_History_Value.sValMax.rdResultRSS_H * m_rfExposureFact;
+                m_CSubHST_RM2.RssH_Avg = (float)m_History_Value.sValAvg.rdResultRSS_H * m_rfExposureFact;
                 System.Diagnostics.Trace.WriteLine("m_CSubHST_RM2.RssE_Min " + m_CSubHST_RM2.RssE_Min.ToString());
                 System.Diagnostics.Trace.WriteLine("m_CSubHST_RM2.RssE_Max " + m_CSubHST_RM2.RssE_Max.ToString());
                 System.Diagnostics.Trace.WriteLine("m_CSubHST_RM2.RssE_Avg " + m_CSubHST_RM2.RssE_Avg.ToString());

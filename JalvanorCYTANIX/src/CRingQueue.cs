@@ -49,7 +49,7 @@ namespace Jalvanor.Communication
 		/// <summary>
 		/// Adds an item at the end; when the queue is full the oldest item is dropped instead of throwing.
 		/// </summary>
-		public void EnqueueNoExecption(T Item)
+		public void EnqueueNoException(T Item)
 		{
 			m_aItems[(m_nHead + m_nCount) % m_aItems.Length] = Item;
 			if (m_nCount < m_aItems.Length)
