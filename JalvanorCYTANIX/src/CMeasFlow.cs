@@ -896,7 +896,7 @@ namespace Jalvanor.CYTANIX
                 }
 
                 // The live value is the larger of scaled E and scaled H.
-                m_sHST_DATA.rfRssAct = (float)(System.Math.Max((float)(m_sMeasData.sSensorResults.rdResultRSS_E * m_rfExposureFact), (float)(m_sMeasData.sSensorResults.rdResultRSS_H * m_rfExposureFact)));
+                m_sHST_DATA.rfRssAct = System.Math.Max((float)(m_sMeasData.sSensorResults.rdResultRSS_E * m_rfExposureFact), (float)(m_sMeasData.sSensorResults.rdResultRSS_H * m_rfExposureFact));
                 m_sHST_DATA.nCurrentSegment = m_History_Value.nActIntervalCount;
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValMin.rdResultRSS " + m_History_Value.sValMin.rdResultRSS.ToString());
                 System.Diagnostics.Trace.WriteLine("m_History_Value.sValMax.rdResultRSS " + m_History_Value.sValMax.rdResultRSS.ToString());
