@@ -78,7 +78,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         /// <param name="Dataset">CDataset</param>
         /// <returns>string[]</returns>
-        /// <example>string[] = CNBMFunctions.FillArrayParamValues(Dataset);</example>
+        /// <example>string[] = CGeneralHelpers.FillArrayParamValues(Dataset);</example>
         public static string[] FillArrayParamValues(CDataset Dataset)
         {
             CDatasetHeader DHeader = Dataset.DatasetHeader;
@@ -206,7 +206,7 @@ namespace Jalvanor.CYTANIX
         /// </summary>
         /// <param name="Dataset">CDataset</param>
         /// <returns>string[]</returns>
-        /// <example>string[] = CNBMFunctions.FillArrayParamValues(Dataset);</example>
+        /// <example>string[] = CGeneralHelpers.FillArrayParamValuesForEHP(Dataset);</example>
         public static string[] FillArrayParamValuesForEHP(CDataset Dataset)
         {
             #region define header string array
