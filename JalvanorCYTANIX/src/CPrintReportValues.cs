@@ -638,7 +638,7 @@ namespace Jalvanor.CYTANIX
 
                 // Colour code 2 marks the first row's value red. The Length check lets an empty
                 // colour entry print black.
-                if ((Colors[0].Length > 0) && (Colors[0][0] == 2))
+                if ((Colors[0].Length > 0) && (Colors[0][0] == CValuesHelpers.SignalOD))
                     SolidBrush = Brushes.Red; //alter Tabellabschnitt
                 else
                     SolidBrush = Brushes.Black;
@@ -692,7 +692,7 @@ namespace Jalvanor.CYTANIX
                     {
                         // Colours begin at column 2 here, because this layout has only two text
                         // columns before the values.
-                        if ((j-2) < Colors[i].Length && (Colors[i][j - 2] == 2))
+                        if ((j-2) < Colors[i].Length && (Colors[i][j - 2] == CValuesHelpers.SignalOD))
                             SolidBrush = Brushes.Red; //alter Tabellabschnitt
                         else
                             SolidBrush = Brushes.Black;

@@ -505,7 +505,7 @@ namespace Jalvanor.CYTANIX
 				// Color code 2 marks a value shown in red. Color index i belongs to grid column i
 				// + 1, because the first column holds no colored values.
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -543,7 +543,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1.Rows[nRow].Height = 2 * dataGridView1.Rows[nRow].Height;
 				nHeight += dataGridView1.Rows[nRow].Height;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -580,7 +580,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1.Rows[nRow].Height = 2 * dataGridView1.Rows[nRow].Height;
 				nHeight += dataGridView1.Rows[nRow].Height;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -672,7 +672,7 @@ namespace Jalvanor.CYTANIX
 				}
 				newRows.Add(r);
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						r.Cells[i + 3].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			dataGridView1.Rows.AddRange(newRows.ToArray());
@@ -746,7 +746,7 @@ namespace Jalvanor.CYTANIX
 			nHeight += dataGridView1.Rows[nRow].Height;
 			// Only the first color flag of the main row is checked, and it colors the value column
 			// (grid column 2), as in the subdataset table below.
-			if (byColor[0][0] == 2)
+			if (byColor[0][0] == CValuesHelpers.SignalOD)
 				dataGridView1[2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 
 			//set caption of dataGridView1
@@ -781,7 +781,7 @@ namespace Jalvanor.CYTANIX
 				nHeight2 += nRowHeight;
 
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView2[i + 2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			//set caption & visibility of dataGridView2
@@ -853,7 +853,7 @@ namespace Jalvanor.CYTANIX
 					nRowHeight = AutoRowHeightHelper(nRow, dataGridView1);
 				nHeight += nRowHeight;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 3, nRow].Style.ForeColor = System.Drawing.Color.Red;
 				// After row 300 the table is sized and drawn once, so the first rows show while
 				// the rest are still being added.
@@ -958,7 +958,7 @@ namespace Jalvanor.CYTANIX
 					nRowHeight = AutoRowHeightHelper(nRow, dataGridView1);
 				nHeight += nRowHeight;
 				for (int c = 0; c < byColor[j].Length; c++)
-					if (byColor[j][c] == 2)
+					if (byColor[j][c] == CValuesHelpers.SignalOD)
 						dataGridView1[c + 2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 				i++;
 				if (i == 300)
@@ -1010,7 +1010,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1.Rows[nRow].Height = 2 * dataGridView1.Rows[nRow].Height;
 				nHeight += dataGridView1.Rows[nRow].Height;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -1054,7 +1054,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1.Rows[nRow].Height = 2 * dataGridView1.Rows[nRow].Height;
 				nHeight += dataGridView1.Rows[nRow].Height;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -1109,7 +1109,7 @@ namespace Jalvanor.CYTANIX
 					nRowHeight = AutoRowHeightHelper(nRow, dataGridView1);
 				nHeight += nRowHeight;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 3, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -1216,7 +1216,7 @@ namespace Jalvanor.CYTANIX
 					nRowHeight = AutoRowHeightHelper(nRow, dataGridView1);
 				nHeight += nRowHeight;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -1259,7 +1259,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1.Rows[nRow].Height = 2 * dataGridView1.Rows[nRow].Height;
 				nHeight += dataGridView1.Rows[nRow].Height;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 1, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
@@ -1307,7 +1307,7 @@ namespace Jalvanor.CYTANIX
 					nRowHeight = AutoRowHeightHelper(nRow, dataGridView1);
 				nHeight += nRowHeight;
 				for (i = 0; i < byColor[j].Length; i++)
-					if (byColor[j][i] == 2)
+					if (byColor[j][i] == CValuesHelpers.SignalOD)
 						dataGridView1[i + 3, nRow].Style.ForeColor = System.Drawing.Color.Red;
 			}
 			SetDGV1ToMaxPossibleHeight(nHeight);
