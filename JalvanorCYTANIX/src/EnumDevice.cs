@@ -1,7 +1,7 @@
 namespace Jalvanor.CYTANIX
 {
 	/// <summary>
-	/// Values the RM2 setup uses.
+	/// Values the device setups and replies use.
 	/// </summary>
 	public static class EnumDevice
 	{

@@ -527,7 +527,7 @@ namespace Jalvanor.CYTANIX
             // An error code is logged and ends the chain, and the user is told instead of the
             // success box. The logged state is the step about to run, not the one that failed: 0
             // means the averaging-time reply, 2 the unit reply, 3 the alarm-function reply.
-            if (RespError.SuccessfullyParsed == true && RespError.ErrorCode != 0)
+            if (RespError.SuccessfullyParsed == true && RespError.ErrorCode != (int)EnumDevice.EErrors.EM_NO_ERROR)
             {
                 Trace.WriteLine("0150\t" + RespError.ErrorCode + " " + this.m_nSetSetupParaState);
                 Trace.Flush();

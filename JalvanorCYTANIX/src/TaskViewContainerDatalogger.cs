@@ -960,7 +960,7 @@ namespace Jalvanor.CYTANIX
 			{
 				// A non-zero device error code is only traced, and the index is left as it was. A
 				// zero code re-reads the emptied memory.
-				if (RespTemp.ErrorCode != 0)
+				if (RespTemp.ErrorCode != (int)EnumDevice.EErrors.EM_NO_ERROR)
 				{
 					System.Diagnostics.Trace.WriteLine("0150\t" + RespTemp.ErrorCode.ToString());
 					System.Diagnostics.Trace.Flush();

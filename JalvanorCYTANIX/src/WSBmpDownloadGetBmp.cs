@@ -277,7 +277,7 @@ namespace Jalvanor.CYTANIX
     {
       // Unlocks the queue only on success; on failure the lock stays until the disconnect closes
       // the step.
-      if (((CErrorCodeResp)Resp).ErrorCode == 0)
+      if (((CErrorCodeResp)Resp).ErrorCode == (int)EnumDevice.EErrors.EM_NO_ERROR)
       {
         CSharedObjects.CommManager.UnlockCmdQueue((int)CMD_GROUPS.CmdGroup_BmpDownloadGetBmp);
         _Close();
@@ -303,7 +303,7 @@ namespace Jalvanor.CYTANIX
     private void HandleSetRemoteOFF(Jalvanor.DeviceCommunication.CResponse Resp)
     {
       // Success here starts the first screenshot automatically by clicking the get button.
-      if (((CErrorCodeResp)Resp).ErrorCode == 0)
+      if (((CErrorCodeResp)Resp).ErrorCode == (int)EnumDevice.EErrors.EM_NO_ERROR)
       { //remote is off
         //wait for clearing the buffer
         System.Threading.Thread.Sleep(200);
