@@ -773,7 +773,7 @@ namespace Jalvanor.CYTANIX
 		private void DoCommonDSAssignment( ref CDataset ds)
 		{
 			ds.DatasetHeader.DeviceProductName = CSharedObjects.ConnectedDeviceProductName;
-            ((CDatasetHeaderHST_RM2)ds.DatasetHeader).DeviceType = (EnumDeviceTypes) Enum.Parse(typeof(EnumDeviceTypes), CSharedObjects.ConnectedDeviceType.ToString());
+            ((CDatasetHeaderHST_RM2)ds.DatasetHeader).DeviceType = CSharedObjects.ConnectedDeviceType;
 			ds.DatasetHeader.PartNumber = CSharedObjects.ConnectedDevicePartNumber;
 			ds.DatasetHeader.DeviceSerialNumber = CSharedObjects.ConnectedDeviceSerialNumber;
 			ds.DatasetHeader.DeviceCalDueDate = CSharedObjects.ConnectedDeviceCalDueDate;
