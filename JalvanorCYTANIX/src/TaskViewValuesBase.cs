@@ -29,8 +29,8 @@ namespace Jalvanor.CYTANIX
 		/// Height the rows need without a vertical scroll bar. Kept so that panel resizes and
 		/// scroll bar changes can re-fit the table without rebuilding it.
 		/// </summary>
-		int m_nPreferedDGV1Height;
-		int m_nPreferedDGV2Height;
+		int m_nPreferredDGV1Height;
+		int m_nPreferredDGV2Height;
 		/// <summary>
 		/// Set when a horizontal scroll bar appears or disappears, so the next height fit applies
 		/// the adjusted preferred height.
@@ -236,20 +236,20 @@ namespace Jalvanor.CYTANIX
 
 			// The requested height is stored before any scroll bar change, so the scroll bar
 			// handler adjusts the height this call fits to.
-			m_nPreferedDGV1Height = Height;
+			m_nPreferredDGV1Height = Height;
 			if (Height < MaxHeight)
 			{//no vertical scroll bar needed, set preferred height
 				// With only a horizontal scroll bar allowed, a horizontal scroll bar appearing
 				// raises the preferred height by its own height instead of forcing a vertical one.
 				dataGridView1.ScrollBars = ScrollBars.Horizontal;
-				dataGridView1.Height = m_nPreferedDGV1Height;
+				dataGridView1.Height = m_nPreferredDGV1Height;
 				if (m_fHScrollBarHasModifiedHeight)
 				{//a horz. scroll bar was inserted whose height has to be substracted
 				 //from the preferred height
 					m_fHScrollBarHasModifiedHeight = false;
 					// Applies the preferred height again after the scroll bar handler has changed
 					// it, and clears the flag so the handler's next change is noticed.
-					dataGridView1.Height = m_nPreferedDGV1Height;
+					dataGridView1.Height = m_nPreferredDGV1Height;
 				}
 
 			}
@@ -278,16 +278,16 @@ namespace Jalvanor.CYTANIX
 			if (MaxHeight < 30)
 				MaxHeight = 30;
 
-			m_nPreferedDGV2Height = Height;
+			m_nPreferredDGV2Height = Height;
 			if (Height < MaxHeight)
 			{//no vertical scroll bar needed, set preferred height
 				dataGridView2.ScrollBars = ScrollBars.Horizontal;
-				dataGridView2.Height = m_nPreferedDGV2Height;
+				dataGridView2.Height = m_nPreferredDGV2Height;
 				if (m_fHScrollBarHasModifiedHeight)
 				{//a horz. scroll bar was inserted whose height has to be substracted
 				 //from the preferred height
 					m_fHScrollBarHasModifiedHeight = false;
-					dataGridView2.Height = m_nPreferedDGV2Height;
+					dataGridView2.Height = m_nPreferredDGV2Height;
 				}
 
 			}
@@ -316,9 +316,9 @@ namespace Jalvanor.CYTANIX
 		}
 
 		//--------------------
-		//method ShowLabelCaptionDVG1
+		//method ShowLabelCaptionDGV1
 		//--------------------
-		void ShowLabelCaptionDVG1()
+		void ShowLabelCaptionDGV1()
 		{
 			// The table moves down by the caption height plus 3 px, only when the caption was
 			// hidden, so repeated calls do not shift it again.
@@ -601,7 +601,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderHST_RM2 dshHST_RM2 = (CDatasetHeaderHST_RM2)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionHST(dshHST_RM2, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsHST(
@@ -750,7 +750,7 @@ namespace Jalvanor.CYTANIX
 				dataGridView1[2, nRow].Style.ForeColor = System.Drawing.Color.Red;
 
 			//set caption of dataGridView1
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 			//resize dataGridView1
 			SetDGV1ToMaxPossibleHeight(nHeight);
 
@@ -803,7 +803,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderTIM dshTIM = (CDatasetHeaderTIM)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionTIM(dshTIM, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsT1(
@@ -882,7 +882,7 @@ namespace Jalvanor.CYTANIX
 			// Log datasets have one more column, and an extra caption above it.
 			fLogValues = dshCON.StoreRange == teNBM.CConstStoreMode_Range ? true : false;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionC1(dshCON);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 			labelCaptionDGV1a.Text = CValuesHelpers.GetTableCaptionC1a();
 
 			// j counts the columns used: 3 fixed columns, plus one for log, plus 2 or 3 for GPS.
@@ -1073,7 +1073,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderLFS dshLFS = (CDatasetHeaderLFS)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionLFS(dshLFS, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFS(
@@ -1127,7 +1127,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderLFST dshLFST = (CDatasetHeaderLFST)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionLFST(dshLFST, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFST(
@@ -1179,7 +1179,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderLFT dshLFT = (CDatasetHeaderLFT)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionLFT(dshLFT, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFT(
@@ -1234,7 +1234,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderWPV dshWPV = (CDatasetHeaderWPV)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionWPV(dshWPV);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsWPV(dshWPV);
 			//set column headers
@@ -1278,7 +1278,7 @@ namespace Jalvanor.CYTANIX
 			//prepare data
 			CDatasetHeaderWPH dshWPH = (CDatasetHeaderWPH)m_DatasetToDisplay.DatasetHeader;
 			labelCaptionDGV1.Text = CValuesHelpers.GetTableCaptionWPH(dshWPH, m_DatasetToDisplay.SubDatasets.Count);
-			ShowLabelCaptionDVG1();
+			ShowLabelCaptionDGV1();
 
 			int ccol = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsWPH(
@@ -1458,16 +1458,16 @@ namespace Jalvanor.CYTANIX
 			{//avoid vertical scroll bar because of scroll bar
 			 //modify preferred height
 				if (hsb.Parent == dataGridView1)
-					m_nPreferedDGV1Height += hsb.Height;
+					m_nPreferredDGV1Height += hsb.Height;
 				else
-					m_nPreferedDGV2Height += hsb.Height;
+					m_nPreferredDGV2Height += hsb.Height;
 			}
 			else
 			{
 				if (hsb.Parent == dataGridView1)
-					m_nPreferedDGV1Height -= hsb.Height;
+					m_nPreferredDGV1Height -= hsb.Height;
 				else
-					m_nPreferedDGV2Height -= hsb.Height;
+					m_nPreferredDGV2Height -= hsb.Height;
 			}
 			// The next height fit applies the changed preferred height.
 			m_fHScrollBarHasModifiedHeight = true;
@@ -1517,11 +1517,11 @@ namespace Jalvanor.CYTANIX
 		{
 			// A resize only re-fits the heights that were last requested. Rows are not rebuilt.
 			if (dataGridView1.Visible)
-				SetDGV1ToMaxPossibleHeight(m_nPreferedDGV1Height);
+				SetDGV1ToMaxPossibleHeight(m_nPreferredDGV1Height);
 			// Table 2 is handled after table 1 because it is placed below table 1's new bottom
 			// edge.
 			if (dataGridView2.Visible)
-				SetDGV2ToMaxPossibleHeightLocation(m_nPreferedDGV2Height);
+				SetDGV2ToMaxPossibleHeightLocation(m_nPreferredDGV2Height);
 		}
 
 		#endregion eventhandlers
