@@ -238,8 +238,8 @@ namespace Jalvanor.CYTANIX
                 return;
             }
 
-            CValueDisplayPair[] astrAvgTimes = CAverageTimes.GetValueDisplayPairs();
-            this.comboboxAvgTime.DataSource = astrAvgTimes;
+            CValueDisplayPair[] astrDisplayedValues = CAverageTimes.GetValueDisplayPairs();
+            this.comboboxAvgTime.DataSource = astrDisplayedValues;
 
             this.comboboxUnit.DataSource = new CValueDisplayPair[] { new CValueDisplayPair(teNBM.V_m, CSharedObjects.GetUnitString(teNBM.V_m)),
                                                                      new CValueDisplayPair(teNBM.A_m, CSharedObjects.GetUnitString(teNBM.A_m)),
@@ -251,12 +251,12 @@ namespace Jalvanor.CYTANIX
 
             // Each shaped-limit item's value is its index, which matches how AlarmThresholdShaped
             // is stored.
-            astrAvgTimes = new CValueDisplayPair[this.m_astrPercentAlarmThrs.Length];
+            astrDisplayedValues = new CValueDisplayPair[this.m_astrPercentAlarmThrs.Length];
             for (int i = 0; i < this.m_astrPercentAlarmThrs.Length; i++)
             {
-                astrAvgTimes[i] = new CValueDisplayPair(i, this.m_astrPercentAlarmThrs[i]);
+                astrDisplayedValues[i] = new CValueDisplayPair(i, this.m_astrPercentAlarmThrs[i]);
             }
-            this.comboboxAlarmThrS.DataSource = astrAvgTimes;
+            this.comboboxAlarmThrS.DataSource = astrDisplayedValues;
 
             // For the backlight, -1 is off, int.MaxValue is always on, and other values are
             // seconds. These numbers are written into the setup and sent to the device as they
@@ -418,10 +418,10 @@ namespace Jalvanor.CYTANIX
 
         private void HandleGetSetupPara(CResponse Resp)
         {
-            CIntegerResp Resp1;
-            CStringResp Resp2;
-            CEnumIntResp Resp3;
-            CEnumResp Resp4;
+            CIntegerResp RespInteger;
+            CStringResp RespString;
+            CEnumIntResp RespEnumInt;
+            CEnumResp RespEnum;
             CCommand oCmd = null;
 
             // Each case casts Resp to the reply type of the command the previous step enqueued, so
@@ -432,8 +432,8 @@ namespace Jalvanor.CYTANIX
                 // Case 0 advances the state here and again after the switch, so it goes from 0 to
                 // 2 and the unit reply is handled by case 2. There is no case 1.
                 case 0: 
-                    Resp1 = (CIntegerResp)Resp;
-                    this.m_CurrentSetup520.AveragingTime = Resp1.nParam01;
+                    RespInteger = (CIntegerResp)Resp;
+                    this.m_CurrentSetup520.AveragingTime = RespInteger.nParam01;
 
 					// EnumMode makes the unit come back as a CEnumResp, which case 2 casts to. The
 					// flag and the cast have to change together.
@@ -443,29 +443,29 @@ namespace Jalvanor.CYTANIX
                     break;
 
                 case 2:
-                    Resp4 = (CEnumResp)Resp;
-                    this.m_CurrentSetup520.Unit = Resp4.eParam01;
+                    RespEnum = (CEnumResp)Resp;
+                    this.m_CurrentSetup520.Unit = RespEnum.eParam01;
 
 					oCmd = new CGetAlarmCmd();
                     break;
 
                 case 3:
-                    Resp2 = (CStringResp)Resp;
-                    this.m_CurrentSetup520.AlarmFunction = Resp2.eParam01;
+                    RespString = (CStringResp)Resp;
+                    this.m_CurrentSetup520.AlarmFunction = RespString.eParam01;
 
 					oCmd = new CGetAlarmThrNormalCmd();
                     break;
 
                 case 4:
-                    Resp1 = (CIntegerResp)Resp;
-                    this.m_CurrentSetup520.AlarmThresholdNormal = Resp1.nParam01;
+                    RespInteger = (CIntegerResp)Resp;
+                    this.m_CurrentSetup520.AlarmThresholdNormal = RespInteger.nParam01;
 
 					oCmd = new CGetAlarmThrShapedCmd();
                     break;
 
                 case 5:
-                    Resp1 = (CIntegerResp)Resp;
-                    this.m_CurrentSetup520.AlarmThresholdShaped = Resp1.nParam01;
+                    RespInteger = (CIntegerResp)Resp;
+                    this.m_CurrentSetup520.AlarmThresholdShaped = RespInteger.nParam01;
 
 					// EnumIntMode makes the reply a CEnumIntResp. Cases 6 to 8 cast to that type.
 					oCmd = new CGetAutoLightCmd();
@@ -473,24 +473,24 @@ namespace Jalvanor.CYTANIX
                     break;
 
                 case 6:
-                    Resp3 = (CEnumIntResp)Resp;
-                    this.m_CurrentSetup520.AutoLightOff = Resp3.Param01;
+                    RespEnumInt = (CEnumIntResp)Resp;
+                    this.m_CurrentSetup520.AutoLightOff = RespEnumInt.Param01;
 
 					oCmd = new CGetAutoPowerOffCmd();
 					((CGetAutoPowerOffCmd)oCmd).EnumIntMode = true;
                     break;
 
                 case 7:
-                    Resp3 = (CEnumIntResp)Resp;
-                    this.m_CurrentSetup520.AutoPowerOff = Resp3.Param01;
+                    RespEnumInt = (CEnumIntResp)Resp;
+                    this.m_CurrentSetup520.AutoPowerOff = RespEnumInt.Param01;
 
 					oCmd = new CGetAutoZeroIntervalCmd();
 					((CGetAutoZeroIntervalCmd)oCmd).EnumIntMode = true;
                     break;
 
                 case 8:
-                    Resp3 = (CEnumIntResp)Resp;
-                    this.m_CurrentSetup520.AutoZeroInterval = Resp3.Param01;
+                    RespEnumInt = (CEnumIntResp)Resp;
+                    this.m_CurrentSetup520.AutoZeroInterval = RespEnumInt.Param01;
 
 					oCmd = new CGetSpatialAvgModeCmd();
                     break;
@@ -499,8 +499,8 @@ namespace Jalvanor.CYTANIX
                 // firmware version is taken now so that a later Save stamps the file with the
                 // version of the device this setup came from.
                 case 9:
-                    Resp2 = (CStringResp)Resp;
-                    this.m_CurrentSetup520.SpatialAvgMode = Resp2.eParam01;
+                    RespString = (CStringResp)Resp;
+                    this.m_CurrentSetup520.SpatialAvgMode = RespString.eParam01;
 
                     this.m_DisplayedSetupsFWVersion = CSharedObjects.ConnectedDeviceFWVersion;
                     this.SetupsDisplayState = TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP;

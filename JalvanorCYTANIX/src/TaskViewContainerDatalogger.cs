@@ -1207,7 +1207,7 @@ namespace Jalvanor.CYTANIX
 		/// <param name="e"></param>
 		private void CSiteAutoFill_SitesModified(EventArgs e)
 		{
-			DataRow DRT;
+			DataRow drNearestSite;
 			// Only auto-filled addresses of datasets already read are refreshed. A site beyond the
 			// radius leaves the old address in place.
 			for (int nIndex = 0; nIndex < m_nDLNumber; nIndex++)
@@ -1217,10 +1217,10 @@ namespace Jalvanor.CYTANIX
 					// The handler is detached while the address is replaced. Otherwise
 					// DS_AddressChanged would clear the auto-filled flag and select the row.
 					m_aDatasets[nIndex].AddressChanged -= m_AddressChanged;
-					DRT = CSiteAutoFill.GetNearestSite(m_aDatasets[nIndex].DatasetHeader.GPSLatitude, m_aDatasets[nIndex].DatasetHeader.GPSLongitude, CApplicationSettings.GPSSiteAutoFillRadius);
-					if (DRT != null)
+					drNearestSite = CSiteAutoFill.GetNearestSite(m_aDatasets[nIndex].DatasetHeader.GPSLatitude, m_aDatasets[nIndex].DatasetHeader.GPSLongitude, CApplicationSettings.GPSSiteAutoFillRadius);
+					if (drNearestSite != null)
 					{
-						m_aDatasets[nIndex].Address = (string)DRT["Site"];
+						m_aDatasets[nIndex].Address = (string)drNearestSite["Site"];
 					}
 					m_aDatasets[nIndex].AddressChanged += m_AddressChanged;
 				}

@@ -87,11 +87,11 @@ namespace Jalvanor.CYTANIX
       return true;
     }
 
-    private void radioButtonWSDelAll_Click(object sender, EventArgs e)
+    private void RadioButtonWSDelAllDevMem_CheckedChanged(object sender, EventArgs e)
     {
       this.ButtonNextEnabled = true;
     }
-    private void radioButtonWSDelAllCancel_Click(object sender, EventArgs e)
+    private void RadioButtonWSDelAllCancel_CheckedChanged(object sender, EventArgs e)
     {
       this.ButtonNextEnabled = false;
     }
@@ -127,7 +127,7 @@ namespace Jalvanor.CYTANIX
       this.RadioButtonWSDelAllDevMem.TabStop = true;
       this.RadioButtonWSDelAllDevMem.Text = "RadioButtonWSDelAllDevMem";
       this.RadioButtonWSDelAllDevMem.UseVisualStyleBackColor = true;
-      this.RadioButtonWSDelAllDevMem.CheckedChanged += new System.EventHandler(this.radioButtonWSDelAll_Click);
+      this.RadioButtonWSDelAllDevMem.CheckedChanged += new System.EventHandler(this.RadioButtonWSDelAllDevMem_CheckedChanged);
       // 
       // RadioButtonWSDelAllCancel
       // 
@@ -139,7 +139,7 @@ namespace Jalvanor.CYTANIX
       this.RadioButtonWSDelAllCancel.TabStop = true;
       this.RadioButtonWSDelAllCancel.Text = "RadioButtonWSDelAllCancel";
       this.RadioButtonWSDelAllCancel.UseVisualStyleBackColor = true;
-      this.RadioButtonWSDelAllCancel.CheckedChanged += new System.EventHandler(this.radioButtonWSDelAllCancel_Click);
+      this.RadioButtonWSDelAllCancel.CheckedChanged += new System.EventHandler(this.RadioButtonWSDelAllCancel_CheckedChanged);
       // 
       // WSDelAllDatasetsDevMem
       // 

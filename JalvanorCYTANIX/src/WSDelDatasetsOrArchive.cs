@@ -24,14 +24,14 @@ namespace Jalvanor.CYTANIX
 
     public override void BecomeActive()
     {
-      int iEnableDevMem = WSDelDatasetsOrArchive.RadioButtonSelDatasetsDisabled;
+      int iEnableSelDatasets = WSDelDatasetsOrArchive.RadioButtonSelDatasetsDisabled;
 
       // StartParameters[0] must be a boxed int; any value other than RadioButtonSelDatasetsEnabled
       // disables the delete option and preselects archive.
       if ((this.WizardOwner.StartParameters != null) && (this.WizardOwner.StartParameters.Length > 0))
-        iEnableDevMem = (int)this.WizardOwner.StartParameters[0];
+        iEnableSelDatasets = (int)this.WizardOwner.StartParameters[0];
 
-      if (iEnableDevMem == WSDelDatasetsOrArchive.RadioButtonSelDatasetsEnabled)
+      if (iEnableSelDatasets == WSDelDatasetsOrArchive.RadioButtonSelDatasetsEnabled)
       {
         radioButtonWSDelDatasets.Enabled = true;
         radioButtonWSDelDatasets.Checked = true;
