@@ -1,8 +1,8 @@
 namespace Jalvanor.CYTANIX
 {
   /// <summary>
-  /// Wizard step choosing between deleting the selected datasets and archiving; the choice is
-  /// returned through WizardOwner.ReturnValues.
+  /// Wizard step choosing between deleting the selected datasets and deleting the whole archive;
+  /// the choice is returned through WizardOwner.ReturnValues.
   /// </summary>
   public class WSDelDatasetsOrArchive : WizardStateBase
   {
@@ -27,7 +27,7 @@ namespace Jalvanor.CYTANIX
       int iEnableSelDatasets = WSDelDatasetsOrArchive.RadioButtonSelDatasetsDisabled;
 
       // StartParameters[0] must be a boxed int; any value other than RadioButtonSelDatasetsEnabled
-      // disables the delete option and preselects archive.
+      // disables the selected datasets option and preselects the whole archive.
       if ((this.WizardOwner.StartParameters != null) && (this.WizardOwner.StartParameters.Length > 0))
         iEnableSelDatasets = (int)this.WizardOwner.StartParameters[0];
 
