@@ -773,7 +773,7 @@ namespace Jalvanor.CYTANIX
 		private void DoCommonDSAssignment( ref CDataset ds)
 		{
 			ds.DatasetHeader.DeviceProductName = CSharedObjects.ConnectedDeviceProductName;
-            ((CDatasetHeaderHST_RM2)ds.DatasetHeader).DeviceType = (EnumDeviceTypes) Enum.Parse(typeof(EnumDeviceTypes), CSharedObjects.ConnectedDeviceType.ToString());
+            ((CDatasetHeaderHST_RM2)ds.DatasetHeader).DeviceType = CSharedObjects.ConnectedDeviceType;
 			ds.DatasetHeader.PartNumber = CSharedObjects.ConnectedDevicePartNumber;
 			ds.DatasetHeader.DeviceSerialNumber = CSharedObjects.ConnectedDeviceSerialNumber;
 			ds.DatasetHeader.DeviceCalDueDate = CSharedObjects.ConnectedDeviceCalDueDate;
@@ -960,7 +960,7 @@ namespace Jalvanor.CYTANIX
 			{
 				// A non-zero device error code is only traced, and the index is left as it was. A
 				// zero code re-reads the emptied memory.
-				if (RespTemp.ErrorCode != 0)
+				if (RespTemp.ErrorCode != (int)EnumDevice.EErrors.EM_NO_ERROR)
 				{
 					System.Diagnostics.Trace.WriteLine("0150\t" + RespTemp.ErrorCode.ToString());
 					System.Diagnostics.Trace.Flush();
@@ -1207,7 +1207,7 @@ namespace Jalvanor.CYTANIX
 		/// <param name="e"></param>
 		private void CSiteAutoFill_SitesModified(EventArgs e)
 		{
-			DataRow DRT;
+			DataRow drNearestSite;
 			// Only auto-filled addresses of datasets already read are refreshed. A site beyond the
 			// radius leaves the old address in place.
 			for (int nIndex = 0; nIndex < m_nDLNumber; nIndex++)
@@ -1217,10 +1217,10 @@ namespace Jalvanor.CYTANIX
 					// The handler is detached while the address is replaced. Otherwise
 					// DS_AddressChanged would clear the auto-filled flag and select the row.
 					m_aDatasets[nIndex].AddressChanged -= m_AddressChanged;
-					DRT = CSiteAutoFill.GetNearestSite(m_aDatasets[nIndex].DatasetHeader.GPSLatitude, m_aDatasets[nIndex].DatasetHeader.GPSLongitude, CApplicationSettings.GPSSiteAutoFillRadius);
-					if (DRT != null)
+					drNearestSite = CSiteAutoFill.GetNearestSite(m_aDatasets[nIndex].DatasetHeader.GPSLatitude, m_aDatasets[nIndex].DatasetHeader.GPSLongitude, CApplicationSettings.GPSSiteAutoFillRadius);
+					if (drNearestSite != null)
 					{
-						m_aDatasets[nIndex].Address = (string)DRT["Site"];
+						m_aDatasets[nIndex].Address = (string)drNearestSite["Site"];
 					}
 					m_aDatasets[nIndex].AddressChanged += m_AddressChanged;
 				}
