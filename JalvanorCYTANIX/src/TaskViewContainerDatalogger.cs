@@ -147,7 +147,7 @@ namespace Jalvanor.CYTANIX
 			// This call is required by the Windows.Forms Form Designer.
             InitializeComponent();
 
-            #region Init tootbar text
+            #region Init toolbar text
 
             this.buttonItemExportCSV.Text = String.Empty;
             this.buttonItemOpenInWord.Text = String.Empty;

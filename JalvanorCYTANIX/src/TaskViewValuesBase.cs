@@ -208,16 +208,16 @@ namespace Jalvanor.CYTANIX
 		//****************************
 
 		//-----------------------------------
-		//method DoColumnHeaderXXX
+		//method DoColumnHeader
 		//----------------------------
-		void DoColumnHeaderXXX(ref DataGridViewTextBoxColumn Column, string HeaderText,
+		void DoColumnHeader(ref DataGridViewTextBoxColumn Column, string HeaderText,
 			int Width, DataGridViewContentAlignment Alignment)
 		{
 			// Sets up one column and makes it visible. AutoSizeMode AllCells lets the grid widen
 			// the column beyond Width when the content needs it.
 			Column.Width = Width;
 			Column.DefaultCellStyle.Alignment = Alignment;
-			Column.HeaderCell.Style.Alignment = Alignment; ;
+			Column.HeaderCell.Style.Alignment = Alignment;
 			Column.HeaderText = HeaderText;
 			Column.Visible = true;
 			Column.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells;
@@ -484,8 +484,8 @@ namespace Jalvanor.CYTANIX
 			CDatasetHeaderNOR dshNOR = (CDatasetHeaderNOR)m_DatasetToDisplay.DatasetHeader;
 			//set column headers
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsN1(dshNOR);
-			DoColumnHeaderXXX(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (i = 2; i < n; i++) dataGridView1.Columns[i].Visible = false;
@@ -522,12 +522,12 @@ namespace Jalvanor.CYTANIX
 			CDatasetHeaderXYZ dshXYZ = (CDatasetHeaderXYZ)m_DatasetToDisplay.DatasetHeader;
 			//set column headers
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsXYZ(dshXYZ);
-			DoColumnHeaderXXX(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column105, asCaptions[4], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column106, asCaptions[5], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column105, asCaptions[4], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column106, asCaptions[5], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (i = 6; i < n; i++) dataGridView1.Columns[i].Visible = false;
@@ -560,11 +560,11 @@ namespace Jalvanor.CYTANIX
 			CDatasetHeaderMON dshMON = (CDatasetHeaderMON)m_DatasetToDisplay.DatasetHeader;
 			//set column headers
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsMON();
-			DoColumnHeaderXXX(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column105, asCaptions[4], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column105, asCaptions[4], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (i = 5; i < n; i++) dataGridView1.Columns[i].Visible = false;
@@ -607,44 +607,44 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsHST(
 				dshHST_RM2, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
 
 			// The minute view has one wide value column. The other views have eight value columns,
 			// some of them with N2 number formatting.
 			if (dshHST_RM2.TempGraphResultsDisplay == teNBM.Logging_RMS_Values)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
 			}
 			else
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
 				// ccol has already moved on, so this format is set on the column configured in the
 				// next call.
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 				m_aDGV1Columns[ccol].DefaultCellStyle.Format = "N2";
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleCenter);
 			}
 			if (fGPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 
 				// The altitude column is added only when the header has a valid GPS altitude, and
 				// it is always the last GPS column.
 				if (dshHST_RM2.HasValidGPSAltitude)
-					DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 			}
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
@@ -699,18 +699,18 @@ namespace Jalvanor.CYTANIX
 			ref DataGridViewTextBoxColumn col6, bool GPSDataVisible, ref int height)
 		{
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsS1(dshSPA, GPSDataVisible);
-			DoColumnHeaderXXX(ref col1, asCaptions[0], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref col2, asCaptions[1], 160, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref col3, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref col1, asCaptions[0], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref col2, asCaptions[1], 160, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref col3, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
 			int nCol = 3;
 			if (GPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref col4, asCaptions[3], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref col5, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref col4, asCaptions[3], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref col5, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
 				nCol = 5;
 				if (dshSPA.HasValidGPSAltitude)
 				{
-					DoColumnHeaderXXX(ref col6, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref col6, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
 					nCol = 6;
 				}
 			}
@@ -809,25 +809,25 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsT1(
 				dshTIM, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 40, DataGridViewContentAlignment.MiddleCenter);
 			// The minute view shows one wide value column. The other views show three.
 			if (dshTIM.TempGraphResultsDisplay == teNBM.Logging_RMS_Values)
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 130, DataGridViewContentAlignment.MiddleRight);
 			else
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
 			}
 			if (fGPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 
 				if (dshTIM.HasValidGPSAltitude)
-					DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 			}
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
@@ -860,7 +860,7 @@ namespace Jalvanor.CYTANIX
 				if (j == 300)
 				{//make window visible time measurement lets try to get only the right row.
 					SetDGV1ToMaxPossibleHeight(nHeight);
-					dataGridView1.Refresh(); ;
+					dataGridView1.Refresh();
 				}
 
 			}
@@ -890,23 +890,23 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsC1(
 				dshCON, fLogValues, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref Column101, asCaptions[0], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[1], 160, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[0], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[1], 160, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
 
 			if (fLogValues)
 			{//log dataset
-				DoColumnHeaderXXX(ref Column104, asCaptions[3], 70, DataGridViewContentAlignment.MiddleCenter);
+				DoColumnHeader(ref Column104, asCaptions[3], 70, DataGridViewContentAlignment.MiddleCenter);
 				j = 4;
 				//GPS data position
 				if (fGPSDataVisible)
 				{
-					DoColumnHeaderXXX(ref Column105, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
-					DoColumnHeaderXXX(ref Column106, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref Column105, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref Column106, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
 					j = 6;
 					if (dshCON.HasValidGPSAltitude)
 					{
-						DoColumnHeaderXXX(ref Column107, asCaptions[6], 95, DataGridViewContentAlignment.MiddleRight);
+						DoColumnHeader(ref Column107, asCaptions[6], 95, DataGridViewContentAlignment.MiddleRight);
 						j = 7;
 					}
 				}
@@ -916,12 +916,12 @@ namespace Jalvanor.CYTANIX
 				//GPS data position
 				if (fGPSDataVisible)
 				{
-					DoColumnHeaderXXX(ref Column104, asCaptions[3], 95, DataGridViewContentAlignment.MiddleRight);
-					DoColumnHeaderXXX(ref Column105, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref Column104, asCaptions[3], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref Column105, asCaptions[4], 95, DataGridViewContentAlignment.MiddleRight);
 					j = 5;
 					if (dshCON.HasValidGPSAltitude)
 					{
-						DoColumnHeaderXXX(ref Column106, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
+						DoColumnHeader(ref Column106, asCaptions[5], 95, DataGridViewContentAlignment.MiddleRight);
 						j = 6;
 					}
 				}
@@ -986,13 +986,13 @@ namespace Jalvanor.CYTANIX
 			i = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFM(dshLFM);
 			//set column headers
-			DoColumnHeaderXXX(ref Column101, asCaptions[i++], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column103, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column104, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column105, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column106, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column107, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[i++], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column103, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column104, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column105, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column106, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column107, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			// i is the number of columns used, so hiding starts right after the last one.
@@ -1031,13 +1031,13 @@ namespace Jalvanor.CYTANIX
 			i = 0;
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLF3(dshLF3);
 			//set column headers
-			DoColumnHeaderXXX(ref Column101, asCaptions[i++], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column103, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column104, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column105, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column106, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column107, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[i++], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column103, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column104, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column105, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column106, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column107, asCaptions[i++], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (; i < n; i++)
@@ -1079,17 +1079,17 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFS(
 				dshLFS, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
 			// Unlike most layouts, the second column here is right-aligned.
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
 			if (fGPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 
 				if (dshLFS.HasValidGPSAltitude)
-					DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 			}
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
@@ -1133,16 +1133,16 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFST(
 				dshLFST, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
 			if (fGPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 
 				if (dshLFST.HasValidGPSAltitude)
-					DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 			}
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
@@ -1185,17 +1185,17 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsLFT(
 				dshLFT, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
 			if (fGPSDataVisible)
 			{
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
-				DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+				DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 
 				if (dshLFT.HasValidGPSAltitude)
-					DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
+					DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 95, DataGridViewContentAlignment.MiddleRight);
 			}
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
@@ -1238,10 +1238,10 @@ namespace Jalvanor.CYTANIX
 
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsWPV(dshWPV);
 			//set column headers
-			DoColumnHeaderXXX(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column101, asCaptions[0], 100, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column102, asCaptions[1], 110, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref Column103, asCaptions[2], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref Column104, asCaptions[3], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (i = 4; i < n; i++)
@@ -1284,10 +1284,10 @@ namespace Jalvanor.CYTANIX
 			string[] asCaptions = CValuesHelpers.GetColumnCaptionStringsWPH(
 				dshWPH, fGPSDataVisible);
 			//set column headers
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
-			DoColumnHeaderXXX(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 50, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 160, DataGridViewContentAlignment.MiddleLeft);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
+			DoColumnHeader(ref m_aDGV1Columns[ccol], asCaptions[ccol++], 110, DataGridViewContentAlignment.MiddleRight);
 			//this dataset doesn't need columns no more
 			n = dataGridView1.ColumnCount - 1;
 			for (i = ccol; i < n; i++)
