@@ -404,9 +404,10 @@ namespace Jalvanor.CYTANIX
 		//--------------------
 		void DisplayDatasetHelper()
 		{
-			// Both tables start at zero height with no rows. Only table 1 is shown by default;
+			// Both tables start with no rows, table 2 at zero height. Table 1 keeps its height
+			// until its layout fits it: set to zero while hidden, it would stay unshown under Mono
+			// once shown again and fitted to its old height. Only table 1 is shown by default;
 			// only the S1 layout turns on table 2 and its caption.
-			dataGridView1.Height = 0;
 			dataGridView2.Height = 0;
 			dataGridView1.Rows.Clear();
 			dataGridView2.Rows.Clear();

@@ -67,8 +67,21 @@ namespace Jalvanor.CYTANIX.Tests
 			Pump();
 		}
 
+		/// <summary>Whether the Values table draws itself: a table that says it is visible but whose window is not shown does not.</summary>
+		private bool ValuesPainted()
+		{
+			bool fPainted = false;
+			PaintEventHandler handler = (s, e) => fPainted = true;
+			m_Values.Paint += handler;
+			m_Values.Invalidate();
+			Pump();
+			m_Values.Paint -= handler;
+			return fPainted;
+		}
+
 		/// <summary>Each click on another row hands its mark on once and the Values table shows all that dataset's records in full;
-		/// a delete refills the index and clears the view, and the next click shows the dataset again.</summary>
+		/// a delete refills the index and clears the view, and the next clicks show the datasets again, the one with as many
+		/// records as the table had before it was cleared too.</summary>
 		[Fact]
 		public void MarkingARowShowsItsDatasetOnceAndADeleteClearsTheView()
 		{
@@ -79,15 +92,20 @@ namespace Jalvanor.CYTANIX.Tests
 				Assert.True(m_Values.Visible);
 				Assert.Equal(aRowRecords[1], m_Values.Rows.Count);
 				Assert.Equal(aRowRecords[1], m_Values.DisplayedRowCount(false));
+				Assert.True(ValuesPainted());
 			}
 			CSharedObjects.DatasetArchive.DeleteDatasets(new[] { CSharedObjects.DatasetArchive.Datasets[1] });
 			CSharedObjects.DatasetArchive.OnDatasetArchiveModified();
 			Pump();
 			Assert.Equal(2, m_Index.Rows.Count);
 			Assert.False(m_Values.Visible);
-			Click(1);
-			Assert.Equal(12, m_Values.Rows.Count);
-			Assert.True(m_Values.Visible);
+			foreach (int[] aRowRecords in new[] { new[] { 0, 4 }, new[] { 1, 12 } })
+			{
+				Click(aRowRecords[0]);
+				Assert.Equal(aRowRecords[1], m_Values.Rows.Count);
+				Assert.True(m_Values.Visible);
+				Assert.True(ValuesPainted());
+			}
 		}
 	}
 }
